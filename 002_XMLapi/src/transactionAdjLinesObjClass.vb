@@ -1,0 +1,39 @@
+Imports Sage.Accounting.SDOEngine
+Imports Sage.Accounting.Common
+Imports Sage.Accounting.Nominal
+Imports System.data
+Imports System.Data.OleDb
+Imports System.Xml
+
+Public Class transactionAdjLinesObjClass
+    Inherits FieldClass
+
+    Public Sub New(theEntityName As String, mappingPrefix As String)
+        MyBase.New(theEntityName, mappingPrefix)
+    End Sub
+    ''' <summary>
+    ''' Reads one adjustment line's fields using the "AL" mapping code. Returns True only when the
+    ''' read succeeds. On failure nothing is returned, so the caller gets False.
+    ''' </summary>
+    Public Function ImportXMLRecord(myXmlTextReader As XmlTextReader, Status As StatusClass) As Boolean
+
+        ' Routine to import the XML for this record
+        ' As this Read routine is called by the parent lines have already been skipped
+
+        LastErrorPosition = EntityName & " : ImportXMLRecord : Initialisation of XML file read"
+
+        ' Set the values to default
+        Status.SetDefaultValuesWhenWrittingFields = True
+
+        ' Read in all the field values
+        If ReadInFieldValuesFromXML(EntityName, "AL", myXmlTextReader, Status) Then
+
+
+            Return True
+        End If
+
+    End Function
+    Public Function processEachLine(ByRef Status As StatusClass, ByRef transObj As TransactionAdjObj, ByRef LineCount As Long) As Boolean
+
+    End Function
+End Class
