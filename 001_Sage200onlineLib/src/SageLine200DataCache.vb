@@ -27,8 +27,8 @@ Public Class SageLine200customer_contacts
     End Sub
 
     Public Sub AccountChanged(id As Int64)
-        currentAccountID = id
         ResetAllCache()
+        currentAccountID = id
     End Sub
 
     Public Class customer_contacts
@@ -97,7 +97,7 @@ Public Class SageLine200customer_contacts
             jsonResult = ""
             globalsStuff.checkCreateAPIClient()
 
-            jsonResult = globalsStuff.apiClient.Get(jsonEndPoint & "?$filter=id eq " & currentAccountID)
+            jsonResult = globalsStuff.apiClient.Get(jsonEndPoint & "?$filter=customer_id eq " & currentAccountID)
             If jsonResult <> "" Then
                 Dim invCodes As IEnumerable(Of customer_contacts)
                 ' A response that is not a JSON array throws here and is reported through
@@ -170,8 +170,8 @@ Public Class SageLine200customer_delivery_addresses
     End Sub
 
     Public Sub AccountChanged(id As Int64)
-        currentAccountID = id
         ResetAllCache()
+        currentAccountID = id
     End Sub
 
     Public Class customer_delivery_addresses
@@ -244,7 +244,7 @@ Public Class SageLine200customer_delivery_addresses
             jsonResult = ""
             globalsStuff.checkCreateAPIClient()
 
-            jsonResult = globalsStuff.apiClient.Get(jsonEndPoint & "?$filter=id eq " & currentAccountID)
+            jsonResult = globalsStuff.apiClient.Get(jsonEndPoint & "?$filter=customer_id eq " & currentAccountID)
             If jsonResult <> "" Then
                 Dim invCodes As IEnumerable(Of customer_delivery_addresses)
                 invCodes = JsonConvert.DeserializeObject(Of IEnumerable(Of customer_delivery_addresses))(jsonResult)

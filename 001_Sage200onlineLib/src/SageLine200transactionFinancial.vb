@@ -46,7 +46,7 @@ Public Class SageLine200transactionFinancial
 
             json.add("customer_id", acc.curDB.customer.rec.id)
             json.add("allocation_date", allocationDate)
-            json.addAppendLine("""allocation_lines"":[")
+            json.addAppendLine(",""allocation_lines"":[")
             ' The two lines carry opposite signs so they net to zero. For Amount 100 the invoice
             ' line gets 100 and the receipt line gets -100.
             json.addAppendLine("{""posted_tran_id"":" & SI_ID & ",""value_to_allocate"":" & Amount & "},")
@@ -139,11 +139,10 @@ Public Class SageLine200transactionFinancial
                 json.add("transaction_date", .transaction_date)
                 ' due_date is sent only for invoices. Credit notes never carry one.
                 If isInvoice Then
-                    If .transaction_date = DateSerial(1900, 1, 1) Then
+                    If .due_date = DateSerial(1900, 1, 1) Then
                         .due_date = DateAdd(DateInterval.Day, acc.curDB.customer.rec.payment_terms_in_days, .transaction_date)
-                    Else
-                        json.add("due_date", .due_date)
                     End If
+                    json.add("due_date", .due_date)
                 End If
 
                 ' The currency is read from the customer loaded in acc, not from rec.customer_id.
@@ -285,11 +284,10 @@ Public Class SageLine200transactionFinancial
                 If .transaction_date = DateSerial(1900, 1, 1) Then .transaction_date = Today
                 json.add("transaction_date", .transaction_date)
                 If isInvoice Then
-                    If .transaction_date = DateSerial(1900, 1, 1) Then
+                    If .due_date = DateSerial(1900, 1, 1) Then
                         .due_date = DateAdd(DateInterval.Day, suppSettings.paydays, .transaction_date)
-                    Else
-                        json.add("due_date", .due_date)
                     End If
+                    json.add("due_date", .due_date)
                 End If
 
 

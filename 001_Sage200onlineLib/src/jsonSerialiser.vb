@@ -1,4 +1,4 @@
-Imports globalsStuff.Tools.Text
+Imports Sage200onlineLib.zzText
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 Imports System.Text

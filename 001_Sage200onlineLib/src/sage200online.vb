@@ -143,6 +143,7 @@ Public Class sage200online
             curDB = sage200Companies.Item(CompanyCode)
             current_SiteID = curDB.site_id
             current_CommpanyID = curDB.company_id
+            apiClient = Nothing
             checkCreateAPIClient()
             Exit Function
         End If
@@ -163,9 +164,8 @@ Public Class sage200online
                 curDB = ncurDB
                 current_SiteID = ncurDB.site_id
                 current_CommpanyID = ncurDB.company_id
-                ' Only a newly opened company drops the existing client, and only after the
-                ' site and company IDs are switched; returning to an opened company keeps the
-                ' client.
+                ' The client is dropped after the site and company IDs are switched, so the new
+                ' one is built for this company.
                 apiClient = Nothing
                 checkCreateAPIClient()
                 If getDataAsync Then getAsyncData()
