@@ -104,7 +104,7 @@ Public Class MappingsClass
                         Dim optionalNewName As String = "" ' leave this as an empty string- otherwise the 2nd parameter get ignored
                         Dim parameterValue As String = "" ' leave this as an empty string- otherwise the 2nd parameter get ignored
                         Call parseCommandAndParams(lineEntries(0), postransname, optionalNewName, parameterValue)
-                        If postransname.StartsWith("//") Then Continue Do '9 Commented out so skip on to next line
+                        If postransname.StartsWith("//") Then GoTo NextLine '9 Commented out so skip on to next line
                         ' * hmm now need to use a series of select case statements to do the transaltion - long winded but will make the transaltion happen!
                         postransname = UCase(postransname)
                         Select Case postransname
@@ -136,27 +136,23 @@ Public Class MappingsClass
                             ' applyConversionIfNeedBe looks up by ConversionListName.
                             Case "LISTCURRENCYCODE", "LISTCOUNTRYCODE"  '9 these map almost directly to the conversion details so there is now duplicate code below
                                 Dim recCurrency As conversionListClass
+                                Dim listKey As String = If(postransname = "LISTCOUNTRYCODE", "CountryCode", "Cur")
                                 'CONVERSION LIST
-                                If conversionsLISTList.ContainsKey(postransname) Then
-                                    recCurrency = conversionsLISTList(postransname)
+                                If conversionsLISTList.ContainsKey(listKey) Then
+                                    recCurrency = conversionsLISTList(listKey)
                                 Else
                                     recCurrency = New conversionListClass
-                                    Select Case UCase(postransname)
-                                        Case "LISTCOUNTRYCODE"
-                                            conversionsLISTList.Add("CountryCode", recCurrency)
-                                        Case "LISTCURRENCYCODE"
-                                            conversionsLISTList.Add("Cur", recCurrency)
-                                    End Select
+                                    conversionsLISTList.Add(listKey, recCurrency)
                                 End If
                                 'CONVERSION LIST
                                 Call processFunctionsAndWords(recCurrency, lineEntries, line, 1)
 
                             Case Else ' assume starts with SW_ 
                                 If postransname.StartsWith("SW_") Then
-                                    ' The switch is keyed on the text after the last underscore,
-                                    ' already upper-cased, which getSwitchValue matches by
-                                    ' upper-casing its argument.
-                                    Dim switchName As String = Tools.text.ExtractLastWord(postransname, "_")
+                                    ' The switch is keyed on the text after "SW_", already
+                                    ' upper-cased, which getSwitchValue matches by upper-casing its
+                                    ' argument.
+                                    Dim switchName As String = postransname.Substring(3)
                                     ' Removing first lets a later SW_ line override an earlier one
                                     ' instead of Add throwing on a duplicate key.
                                     If switches.ContainsKey(switchName) Then switches.Remove(switchName)
@@ -204,6 +200,7 @@ Public Class MappingsClass
                         End Select
                     End If
                 End If
+NextLine:
                 line = Tools.text.ExtractCode(txt, True, Chr(10)) & "," : line = line.Replace(Chr(10), "") : line = line.Replace(Chr(13), "")
             Loop
         Catch ex As Exception

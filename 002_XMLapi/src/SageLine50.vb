@@ -129,7 +129,20 @@ Partial Public Class SageLine50
   End Sub
   
 
+  ''' <summary>
+  ''' The one workspace holds the one open company, so this closes it and forgets which company
+  ''' was open and which one UnchangeComany would go back to.
+  ''' </summary>
   Public Sub CloseDatabaseALL()
+    CloseDatabase()
+    connectedWS = Nothing
+    MainCompanyCode = ""
+    sysSettings.CompCode = ""
+    CurrentOLECode = ""
+    CurrnetCompanyPathOpened = ""
+    CurrentUserName = ""
+    curDB.CompanyList_Name = ""
+    curDB.CompanyList_Path = ""
   End Sub
 
   Public Function getCompanyName()
@@ -357,7 +370,7 @@ Partial Public Class SageLine50
   Public Function getCompanyNameFromCode(ByVal CompanyCode As String) As String
 
     If failedToOpenToolkit Then
-      Return False
+      Return ""
     End If
     LastErrorPosition2 = "getCompanyNameFromCode:initiateToolkit:done"
     tools.logs.debugPrintLine("getCompanyNameFromCode:initiateToolkit:Done", , , , , , , , , , , 1024000)
@@ -375,7 +388,7 @@ Partial Public Class SageLine50
       End If
     Next CompanyNum
 
-    Return True 'done 
+    Return "" ' not found
   End Function
   ''' <summary>
   ''' Builds "CODE=Name" pairs, for example "ACME01=Acme Ltd, DEMO01=Demonstration Data". If the

@@ -96,9 +96,9 @@ Public Class StatusClass
             ' the insert.
             TransActivity = TransActivity.Replace("<b>", "")
             TransActivity = TransActivity.Replace("</b>", "")
-            ' Notes go in as an XML comment after every "<sage200Data>" tag; a file without that
-            ' tag is written back with no notes.
-            stt = stt.Replace("<sage200Data>", "<sage200Data>" & vbCrLf & "<!--importInfo" & vbCrLf & Status.getTransactionInfo() & vbCrLf & vbCrLf & "importInfo-->")
+            ' Notes go in as an XML comment after every root tag (settings.XMLrecordName, e.g.
+            ' "<sage50Data>"); a file without that tag is written back with no notes.
+            stt = stt.Replace("<" & settings.XMLrecordName & ">", "<" & settings.XMLrecordName & ">" & vbCrLf & "<!--importInfo" & vbCrLf & Status.getTransactionInfo() & vbCrLf & vbCrLf & "importInfo-->")
 
             Dim FailedFileName As String = SystemSettings.Paths.FailedXML & "\" & My.Computer.FileSystem.GetName(FileName)
             ' With LeaveImportedFiles on, the notes are written into the original file in place;

@@ -3,7 +3,7 @@ Imports System.Xml.XPath
 
 
 Imports Globals.Logging
-Imports Globals.Tools.Text
+Imports XMLapi.zzText
 Imports Globals.XMLblocks
 Imports Globals.Tools.XML_
 Imports System.IO
@@ -179,7 +179,7 @@ Public Class SysSettings : Inherits xmlSettingsClass
         q.bymail_folder = PersistantSettings.GetSetting(section, "bymail_folder", "Inbox")
         q.bymail_username = PersistantSettings.GetSetting(section, "bymail_username", "xxx@gmail.com")
         Dim tp As String = PersistantSettings.GetSetting(section, "bymail_password", "")
-        q.bymail_password = Globals.Tools.Encrypt2.DecryptSHA384(tp, "")
+        q.bymail_password = Globals.Tools.Encrypt2.DecryptSHA384(tp, "ENCRYPTION_KEY")
         q.bymail_subject_prefix = PersistantSettings.GetSetting(section, "bymail_subject_prefix", "")
         q.bymail_do_every_x_mins = NullToZero(PersistantSettings.GetSetting(section, "bymail_do_every_x_mins", ""), 0)
         q.bymail_incoming_port = NullToZero(PersistantSettings.GetSetting(section, "bymail_incoming_port", "993"), 0)
@@ -193,7 +193,7 @@ Public Class SysSettings : Inherits xmlSettingsClass
         f.UserName = PersistantSettings.GetSetting(section, "username", "")
         f.Port = PersistantSettings.GetSetting(section, "port", "21")
         Dim tp3 As String = PersistantSettings.GetSetting(section, "password", "")
-        f.Password = Globals.Tools.Encrypt2.DecryptSHA384(tp3, "")
+        f.Password = Globals.Tools.Encrypt2.DecryptSHA384(tp3, "ENCRYPTION_KEY")
         f.folder = PersistantSettings.GetSetting(section, "folder", "")
         f.do_every_x_mins = NullToZero(PersistantSettings.GetSetting(section, "do_every_x_mins", "0"), 0)
         tstr = PersistantSettings.GetSetting(section, "useSSH", "")

@@ -14,6 +14,7 @@ Public Class TransactionAdjObj
     End Sub
     Public Sub New(theEntityName As String, mappingPrefix As String)
         MyBase.new(theEntityName, mappingPrefix)
+        theEntityName_ = theEntityName
     End Sub
     ''' <summary>
     ''' Reads an adjustment header under the "AH" code, then imports it. RecordIsLockedFlg is passed
@@ -40,7 +41,7 @@ Public Class TransactionAdjObj
         initialiseSwitches()
 
         ' reset line records
-        xmlObj.transactionLinesObj.reset()
+        xmlObj.transactionAdjLinesObj.reset()
 
         If ReadInFieldValuesFromXML(EntityName, "AH", myXmlTextReader, Status) Then  ' get the field values
             ' Import the transaction

@@ -30,7 +30,7 @@ Public Class ZOpenCloseSDKTimer
             If ToolKitIsOpen Then
                 ToolKitIsOpen = False
                 main.LogToStatus("Closing toolkit because no use", 0)
-                acc.CloseDatabaseALL()
+                CloseToolkit()
             End If
         End If
     End Sub
@@ -48,9 +48,9 @@ Public Class ZOpenCloseSDKTimer
                 '20210108  sage200onlineLib uses password and username
                 If Not sageOnLine.ChangeOrOpenCompany(OLDCode, False) Then   '20210106  change this to open the company - 20210601
                     result = "#INVALID"
-                    ErrString = "ERROR Company:" & OLDCode & " is invalid. Values are " & acc.GetCompanyCommaListToDisplay()
+                    ErrString = "ERROR Company:" & OLDCode & " is invalid. Values are " & sageOnLine.GetCompanyCommaListToDisplay()
                 Else
-                    result = acc.curDB.CompanyList_Name
+                    result = sageOnLine.curDB.CompanyName
                 End If
             Case "50"
                 If Not acc.OpenDatabase(OLDCode, ErrString, serviceLevel, userName, password) Then
@@ -74,7 +74,7 @@ Public Class ZOpenCloseSDKTimer
             ' This is reset inside the lock so a tock can't count this call as idle time.
             MinuteCount = 0
             If LastOpenOLECode <> CompanyOLE And LastOpenOLECode <> "" Then
-                acc.CloseDatabaseALL()
+                CloseToolkit()
             End If
             If Not ToolKitIsOpen Then
                 ' This is set before the attempt and stays True on failure. Later calls then

@@ -218,7 +218,8 @@ Partial Public Class frmMain
                 End
             End If
 
-            GardetiaServer = New norvoTroServer(settings.settingsRegName, MainDir)
+            ' The licence client that the check above loaded is kept.
+            If IsNothing(GardetiaServer) Then GardetiaServer = New norvoTroServer(settings.settingsRegName, MainDir)
 
             GardetiaServer.Tock_email_company_id = registration.getLicenseID()
             GardetiaServer.Tock_email_product_id = settings.settingsRegName

@@ -343,6 +343,7 @@ Module main
             frmThatsMe.Label1.Text = "Reading settings"
             Application.DoEvents()
 
+            mappings.setFilename(SystemSettings.Paths.Settings + "\" + settings.AccountsAppID + "_XML_API_mappings.xml")
             xmlObj.readInSettings()
 
             frmThatsMe.Label1.Text = "Initialise " + settings.AccountsName

@@ -2,7 +2,7 @@ Public Class sftpClass
     ''' <summary>
     ''' Downloads each regular file in remoteFolder to DownloadToDir and, unless onTest is set,
     ''' deletes it from the server. The first failure stops the run, and files already handled stay
-    ''' downloaded and removed. The count appears only in StatusOrErrorTxt.
+    ''' downloaded and removed. FileCount and StatusOrErrorTxt give the number downloaded.
     ''' </summary>
     Public Function SFTPDownloadAllFiles(hostname As String, UserName As String, Password As String, remoteFolder As String, DownloadToDir As String, Port As String, ByRef StatusOrErrorTxt As String, ByRef FileCount As Long, onTest As Boolean) As Boolean
         Dim sftp As Chilkat.SFtp
@@ -122,6 +122,7 @@ Public Class sftpClass
 
         ' Disconnect
         sftp.Disconnect()
+        FileCount = j
         StatusOrErrorTxt = "SFTP downloaded " & j & " files"
 
             Return True
@@ -212,7 +213,7 @@ Err1:
             localFilePath = remoteFolder & "\" & CusFile
             Dim serverFilePath As String
 
-            serverFilePath = home & "in/" & CusFile
+            serverFilePath = home & "/in/" & CusFile
 
             ' Open a file on the server...
             Dim handle As String

@@ -35,7 +35,7 @@ Public Class TransactionNomObj
         Status.LogAndRecordActivityMessage("Reading " & EntityName)
 
         '  reset line record
-        xmlObj.transactionLinesObj.reset()
+        xmlObj.transactionNomLinesObj.reset()
 
 
         If ReadInFieldValuesFromXML(EntityName, "NH", myXmlTextReader, Status) Then  ' get the field values

@@ -150,7 +150,7 @@ Partial Public Class transactionObj50Class
 
             ' A zero rate is only logged. The message suggests switching to the other rate source
             ' named by SW_UseSystemExhangeRate.
-            If acc.customer.rec.Currency > 1 Then
+            If ImportTransHeader.AccCurrency > 1 Then
                 If ImportTransHeader.THExchangeRate = 0 Then
                     If SW_UseSystemExhangeRate Then
                         status.LogAndRecordErrorMessage("Exchange rate Is zero In Sage.   Please Set exchange rate Or change system setting In [setup] To Get value from Sheet...", "")

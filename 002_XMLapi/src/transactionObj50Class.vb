@@ -476,7 +476,7 @@ Err:
                     .TAX_CODE = 0
                 End If
 
-                If acc.vat.validate(CStr(.TAX_CODE), result) = True Then
+                If acc.vat.validate(CStr(.TAX_CODE), result) = False Then
                     Status.LogAndRecordErrorMessage(result + " in line " + CStr(LineCount))
                 Else
                     set_TLTaxCodeSet = True
@@ -488,7 +488,7 @@ Err:
                 '* Set flag in case link discount field is not being mapped
                 '* Set in case discount is pre-tax based
                 '*
-                .SERVICE_FLAG = line.GetLastValue()
+                .TLDiscTotValue = line.GetLastValue() * .QTY_ORDER
                 .TLDiscValueSetFlg = True
             End If
             If line.DoesFieldValueNeedUpdating("TLDiscTotValue", Status) Then

@@ -39,7 +39,7 @@ Public Class LibraryTests
     Public Sub Companies_PickInSelectionDialog()
         ' Picks the second row and confirms, as the user would, once the dialog is up.
         Dim pick As EventHandler = Sub()
-                                       Dim frm = Application.OpenForms.OfType(Of frmCompanySelection).FirstOrDefault(Function(f) f.Visible)
+                                       Dim frm = Application.OpenForms.OfType(Of Sage200onlineLib.frmCompanySelection).FirstOrDefault(Function(f) f.Visible)
                                        If frm Is Nothing Then Return
                                        Dim list = frm.Controls.OfType(Of ListView).First
                                        If list.Items.Count > 1 Then list.Items(1).Selected = True
