@@ -2,7 +2,7 @@ Public Class frmCompanySelection
     Inherits System.Windows.Forms.Form
     ''' <summary>
     ''' Stays False unless OK or a double-click chose a company; the caller reads the ret_ fields
-    ''' after the form hides.
+    ''' after the dialog ends.
     ''' </summary>
     Public retOk As Boolean = False
     Public ret_CompanyName As String = ""
@@ -28,12 +28,13 @@ Public Class frmCompanySelection
         Next item
 
         retOk = True
-        ' Hidden, not closed, so the caller can still read the results.
-        Me.Hide()
+        ' Closing ends the modal dialog without disposing it, so the caller can still read the
+        ' results. (Under Mono a dialog ended by Hide leaves the forms it disabled disabled.)
+        Me.Close()
     End Sub
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         retOk = False
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub CompanyListView_DoubleClick(sender As Object, e As EventArgs) Handles CompanyListView.DoubleClick

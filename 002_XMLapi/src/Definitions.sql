@@ -277,6 +277,35 @@ INSERT INTO tags (TagID, TypeCode, PostransName, SQLName_, DataTypeID, TextLen, 
 (104, 'Sage200TransAdj', 'TLCostPrice', NULL, 7, 0, NULL, NULL, NULL, 'Cost price', NULL, 0, 0, 70, 1, 0, 0),
 (105, 'Sage200TransAdj', 'TLDetails', NULL, 6, 60, NULL, NULL, NULL, 'Details', NULL, 0, 0, 80, 1, 0, 0);
 
+-- Sage50XMLTransHeader, Sage50XMLTransSplit: the audit trail's headers (HeaderData) and splits (SplitData): export transHist,
+-- transHistSplit; the names without SQLName_ are the columns exportSage50 writes itself
+INSERT INTO tags (TagID, TypeCode, PostransName, SQLName_, DataTypeID, TextLen, ConID_, ConversionList_, DefaultValue_, Description_, XMLNote, ProcessManuallyImport, Eof, DisplayOrder, XML, HeaderTab, XMLExport1) VALUES
+(1, 'Sage50XMLTransHeader', 'headerUniqueID', NULL, 5, 0, NULL, NULL, NULL, 'Unique id: the first split''s number, joins the lines', NULL, 0, 1, 10, 0, 0, 1),
+(2, 'Sage50XMLTransHeader', 'TYPE', NULL, 6, 4, NULL, NULL, NULL, 'Transaction type (SI, SC, SR, PI, JD ...)', NULL, 0, 0, 20, 0, 0, 1),
+(3, 'Sage50XMLTransHeader', 'transNumber', NULL, 6, 20, NULL, NULL, NULL, 'Type and number, e.g. SI12', NULL, 0, 0, 30, 0, 0, 1),
+(4, 'Sage50XMLTransHeader', 'THAccCode', 'ACCOUNT_REF', 6, 8, NULL, NULL, NULL, 'Account code', NULL, 0, 0, 40, 0, 0, 1),
+(5, 'Sage50XMLTransHeader', 'THTransDate', 'DATE', 2, 0, NULL, NULL, NULL, 'Date', NULL, 0, 0, 50, 0, 0, 1),
+(6, 'Sage50XMLTransHeader', 'THPostedDate', 'POSTED_DATE', 2, 0, NULL, NULL, NULL, 'Date posted', NULL, 0, 0, 60, 0, 0, 1),
+(7, 'Sage50XMLTransHeader', 'THDueDate', 'DATE_DUE', 2, 0, NULL, NULL, NULL, 'Due date', NULL, 0, 0, 70, 0, 0, 1),
+(8, 'Sage50XMLTransHeader', 'THCustRef', 'INV_REF', 6, 30, NULL, NULL, NULL, 'Reference', NULL, 0, 0, 80, 0, 0, 1),
+(9, 'Sage50XMLTransHeader', 'THDetails', 'DETAILS', 6, 60, NULL, NULL, NULL, 'Details', NULL, 0, 0, 90, 0, 0, 1),
+(10, 'Sage50XMLTransHeader', 'THNetAmount', 'Net_Amount', 7, 0, NULL, NULL, NULL, 'Net amount', NULL, 0, 0, 100, 0, 0, 1),
+(11, 'Sage50XMLTransHeader', 'THTaxAmount', 'Tax_Amount', 7, 0, NULL, NULL, NULL, 'Tax amount', NULL, 0, 0, 110, 0, 0, 1),
+(12, 'Sage50XMLTransHeader', 'THAmountPaid', 'Amount_Paid', 7, 0, NULL, NULL, NULL, 'Amount paid', NULL, 0, 0, 120, 0, 0, 1),
+(13, 'Sage50XMLTransHeader', 'outstanding', NULL, 7, 0, NULL, NULL, NULL, 'Outstanding: net plus tax less paid', NULL, 0, 0, 130, 0, 0, 1),
+(14, 'Sage50XMLTransHeader', 'transOutstanding', NULL, 5, 0, NULL, NULL, NULL, '1 when anything is outstanding, else 0', NULL, 0, 0, 140, 0, 0, 1),
+(15, 'Sage50XMLTransHeader', 'recordNumber', NULL, 5, 0, NULL, NULL, NULL, 'Header record number', NULL, 0, 0, 150, 0, 0, 1),
+(1, 'Sage50XMLTransSplit', 'uniqueID', NULL, 5, 0, NULL, NULL, NULL, 'Unique id: the split''s number', NULL, 0, 1, 10, 0, 0, 1),
+(2, 'Sage50XMLTransSplit', 'headerUniqueID', NULL, 5, 0, NULL, NULL, NULL, 'The header''s unique id', NULL, 0, 0, 20, 0, 0, 1),
+(3, 'Sage50XMLTransSplit', 'invoiceNumber', NULL, 6, 20, NULL, NULL, NULL, 'The header''s type and number', NULL, 0, 0, 30, 0, 0, 1),
+(4, 'Sage50XMLTransSplit', 'TLTransDate', 'DATE', 2, 0, NULL, NULL, NULL, 'Date', NULL, 0, 0, 40, 0, 0, 1),
+(5, 'Sage50XMLTransSplit', 'TLNomCode', 'NOMINAL_CODE', 6, 8, NULL, NULL, NULL, 'Nominal code', NULL, 0, 0, 50, 0, 0, 1),
+(6, 'Sage50XMLTransSplit', 'TLDetails', 'DETAILS', 6, 60, NULL, NULL, NULL, 'Details', NULL, 0, 0, 60, 0, 0, 1),
+(7, 'Sage50XMLTransSplit', 'TLNetAmount', 'NET_AMOUNT', 7, 0, NULL, NULL, NULL, 'Net amount', NULL, 0, 0, 70, 0, 0, 1),
+(8, 'Sage50XMLTransSplit', 'TLTaxAmount', 'TAX_AMOUNT', 7, 0, NULL, NULL, NULL, 'Tax amount', NULL, 0, 0, 80, 0, 0, 1),
+(9, 'Sage50XMLTransSplit', 'TLTaxCode', 'TAX_CODE', 5, 0, NULL, NULL, NULL, 'Tax code', NULL, 0, 0, 90, 0, 0, 1),
+(10, 'Sage50XMLTransSplit', 'TLDepartment', 'DEPT_NUMBER', 5, 0, NULL, NULL, NULL, 'Department', NULL, 0, 0, 100, 0, 0, 1);
+
 -- [XML API Export]: one row per table code that exportSage50 handles, for AccountsAppID 50.
 INSERT INTO [XML API Export] (PkID, codename, [Order], Hidden, ExportTagNo, Free, indent, title, Options, LinkToTagsTable, DefaultColumns, ConditionColumns, ConditionValues, comment) VALUES
 ('50', 'currency',     10, 0, 0, 0, 0, 'Currencies',           '',   NULL, NULL, NULL, NULL, 'Every currency: number, code, name and exchange rate.'),
@@ -290,4 +319,6 @@ INSERT INTO [XML API Export] (PkID, codename, [Order], Hidden, ExportTagNo, Free
 ('50', 'prices',       90, 0, 1, 0, 1, 'Prices',               'C',  'Sage50priceListPrice', 'PpPriceList,PpStockCode,PpCalcMethod,PpDiscType,PpValue', NULL, NULL, 'Prices of the price lists, customers and suppliers exported before.'),
 ('50', 'product',     100, 0, 1, 0, 0, 'Products',             'CF', 'Sage50prod', 'PrCode,PrDescription,PrCategory,PrUnitOfSale,PrSalesPrice,PrTaxCode', 'PrCode,PrCategory,PrSupplier', 'equal,begins with,not equal,in', 'Products, deleted ones left out.'),
 ('50', 'productlevel',110, 0, 1, 0, 1, 'Product Stock Levels', 'C',  'Sage50prod', 'PrCode,PrDescription,PrQtyInStock,PrQtyAllocated,PrQtyOnOrder', NULL, NULL, 'Stock levels of every product, on the second export of the hour.'),
-('50', 'project',     120, 0, 1, 0, 0, 'Projects',             'C',  'Sage50proj', 'PjCode,PjName,PjStatus,PjCustomer,PjStartDate,PjEndDate', NULL, NULL, 'Projects.');
+('50', 'project',     120, 0, 1, 0, 0, 'Projects',             'C',  'Sage50proj', 'PjCode,PjName,PjStatus,PjCustomer,PjStartDate,PjEndDate', NULL, NULL, 'Projects.'),
+('50', 'transHist',   130, 0, 1, 0, 0, 'Audit Trail Transactions', 'C', 'Sage50XMLTransHeader', 'headerUniqueID,TYPE,transNumber,THAccCode,THTransDate,THCustRef,THDetails,THNetAmount,THTaxAmount,outstanding', NULL, NULL, 'Transactions posted in the last days set below, and older ones still outstanding when ticked.<br>Written at the end of the export; sales ones keep to the customers exported before.'),
+('50', 'transHistSplit',140, 0, 1, 0, 1, 'Audit Trail Transaction Lines', 'C', 'Sage50XMLTransSplit', 'uniqueID,headerUniqueID,invoiceNumber,TLNomCode,TLDetails,TLNetAmount,TLTaxAmount,TLTaxCode', NULL, NULL, 'The lines (splits) of the transactions above; needs Audit Trail Transactions.');

@@ -114,8 +114,9 @@ Public Class FieldClass
                         If Tools.Text.NullToBlank(rs("XMLConversionList"), "") <> "" Then .ConversionList = Tools.Text.NullToBlank(rs("XMLConversionList"), "")
                         .ConID = Tools.Text.NullToZero(rs("ConID_"), 0)
                         ' A list check (ConID 1, 3) names the mapping file list its values convert
-                        ' through: the LISTCOUNTRYCODE list is "CountryCode", the LISTCURRENCYCODE one "Cur".
-                        If .ConID = 1 Or .ConID = 3 Then .ConversionListName = Tools.Text.NullToBlank(rs("ConversionList_"), "")
+                        ' through after the comma ("50,CountryCode"): the LISTCOUNTRYCODE list is
+                        ' "CountryCode", the LISTCURRENCYCODE one "Cur".
+                        If .ConID = 1 Or .ConID = 3 Then .ConversionListName = Tools.Text.NullToBlank(rs("ConversionList_"), "") : .ConversionListName = Mid(.ConversionListName, InStr(.ConversionListName, ",") + 1)
                         .DataTypeID = rs("DataTypeID")
                         .TextLen = Tools.Text.NullToZero(rs("TextLen"), 0)
                         .Description = Tools.Text.NullToBlank(rs("Description_"), "")

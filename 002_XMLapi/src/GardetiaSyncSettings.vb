@@ -2,8 +2,11 @@ Imports XMLapi.Globals
 
 
 Public Class GardetiaSyncSettings
-    Const url = "https://www.syncserver.example/software/syncsettings"
-    Const hostname = "www.syncserver.example"
+    ' The environment variable XMLAPI_SYNC_SERVER (e.g. http://127.0.0.1:8090, see stubs/SyncServer)
+    ' points the sync at another server than the vendor's.
+    Dim server As New Uri(If(Environment.GetEnvironmentVariable("XMLAPI_SYNC_SERVER"), "https://www.syncserver.example"))
+    Dim url As String = server.GetLeftPart(UriPartial.Authority) & "/software/syncsettings"
+    Dim hostname As String = server.Host
     Const TimeOut = 8
     Const SyncON = True
     Public SyncFileList As New Dictionary(Of String, String)
@@ -155,7 +158,7 @@ Public Class GardetiaSyncSettings
 
         If My.Computer.FileSystem.FileExists(LogDirectoryFullPath) = True Then
             Dim FileStr As String = ""
-            FileStr = Tools.file.ReadFileToText(LogDirectoryFullPath, FileStr)
+            Tools.file.ReadFileToText(LogDirectoryFullPath, FileStr)
             ' Right counts characters, not bytes, and returns the whole text when it is
             ' shorter than 10240 characters.
             Dim sentDetails As String = Microsoft.VisualBasic.Right(FileStr, 10 * 1024) ' last 10KB of file
@@ -205,7 +208,7 @@ Public Class GardetiaSyncSettings
 
     End Sub
     Private Function formatDate(d As DateTime) As String
-        Return Format(d, "yyyyMMdd_hh_mm_ss")
+        Return Format(d, "yyyyMMdd_HH_mm_ss")
     End Function
 
 
@@ -239,7 +242,7 @@ Public Class GardetiaSyncSettings
 
         html.AddFileForUpload("file1", FileNameUploaded)
 
-        Dim resp As Chilkat.HttpResponse = http.SynchronousRequest(hostname, 443, True, html)
+        Dim resp As Chilkat.HttpResponse = http.SynchronousRequest(hostname, server.Port, server.Scheme = "https", html)
         If (resp Is Nothing) Then
             Tools.logs.LogErrorMessage("UploadFile http.SynchronousRequest:" & http.LastErrorText)
 

@@ -58,7 +58,7 @@ Module Globals
     Public Function askForApplication() As String
         Dim answer As String
         Do
-            answer = UCase(Trim(InputBox("Which accounts application will the XML API work with?" & vbCrLf & vbCrLf &
+            answer = UCase(Trim(InputBox("Which accounts application will the XML API" & vbCrLf & "work with?" & vbCrLf &
                                          "50 = Sage 50" & vbCrLf & "200STD = Sage 200 Standard" & vbCrLf & "200EXT = Sage 200 Extra",
                                          "XML API", "50")))
             If answer = "" Then

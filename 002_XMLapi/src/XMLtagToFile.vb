@@ -124,7 +124,7 @@ Public Class XMLtagToFile
             tags = tags & "      </AdjLine>" & vbCrLf & vbCrLf
             tags = tags & "   </AdjHeader>" & vbCrLf & vbCrLf
         End If
-        tags = tags & "/<sage50Data>" & vbCrLf
+        tags = tags & "</sage50Data>" & vbCrLf
         getTagsToFile50 = tags
     End Function
 
@@ -162,7 +162,7 @@ Public Class XMLtagToFile
             tags = tags & "      </AdjLine>" & vbCrLf & vbCrLf
             tags = tags & "   </AdjHeader>" & vbCrLf & vbCrLf
         End If
-        tags = tags & "/<sage200OnlineData>" & vbCrLf
+        tags = tags & "</sage200OnlineData>" & vbCrLf
         getTagsToFile200Online = tags
     End Function
 

@@ -109,7 +109,7 @@ Public Class exportDataClass
                 Case "50"
                     ' The final pass runs once after all companies, even when no company could be
                     ' opened.
-                    exSage50.exportDataForHourAndCode50(1, "doAllStuffAtEnd", "")
+                    exSage50.exportDataForHourAndCode50(exportNo, "doAllStuffAtEnd", "")
 
             End Select
             ' The marker is written only after the end pass and before the upload. Its presence

@@ -450,14 +450,14 @@ Public Class exportSage50
                             Case "equal"
                                 Return UCase(fieldValue) = UCase(.ConValue)
                             Case "begins with"
-                                Return UCase(Left(fieldValue, Len(.ConValue))) <> UCase((.ConValue))
+                                Return UCase(Left(fieldValue, Len(.ConValue))) = UCase((.ConValue))
                             Case "not equal"
                                 Return UCase(fieldValue) <> UCase((.ConValue))
                             Case "in"
                                 ' The value is wrapped in commas so that only whole entries of
                                 ' ConValueList match, e.g. ",AB," is not found in ",ABC,". This
                                 ' assumes the list itself is comma-delimited at both ends.
-                                Return Not .ConValueList.Contains("," & fieldValue & ",")
+                                Return .ConValueList.Contains("," & fieldValue & ",")
                         End Select
                     Else
                         Return True
@@ -516,11 +516,11 @@ Public Class exportSage50
                             Case "equal"
                                 Return UCase(fieldValue) = UCase(.ConValue)
                             Case "begins with"
-                                Return UCase(Left(fieldValue, Len(.ConValue))) <> UCase((.ConValue))
+                                Return UCase(Left(fieldValue, Len(.ConValue))) = UCase((.ConValue))
                             Case "not equal"
                                 Return UCase(fieldValue) <> UCase((.ConValue))
                             Case "in"
-                                Return Not .ConValueList.Contains("," & fieldValue & ",")
+                                Return .ConValueList.Contains("," & fieldValue & ",")
                         End Select
                     Else
                         Return True

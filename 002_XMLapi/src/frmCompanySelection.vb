@@ -20,10 +20,11 @@ Public Class frmCompanySelection
             ret_CompanyPATH = aSelected.SubItems.Item(2).Text
         Next
 
-        ' Hide ends the modal dialog but keeps the form, so the caller can still read these public
-        ' fields afterwards.
+        ' Close ends the modal dialog; a closed dialog is not disposed, so the caller can still
+        ' read these public fields afterwards. (Under Mono a dialog ended by Hide leaves the
+        ' forms it disabled disabled.)
         retOk = True
-        Me.Hide()
+        Me.Close()
 
     End Sub
 
@@ -33,7 +34,7 @@ Public Class frmCompanySelection
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         retOk = False
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub CompanyListView_DoubleClick(sender As Object, e As EventArgs) Handles CompanyListView.DoubleClick

@@ -316,18 +316,19 @@ Partial Public Class frmMain
             End If
 
             ' The older files open first and 1.log opens last, so the file with the newest entries
-            ' ends up on top.
+            ' ends up on top. Each path goes quoted, so spaces and backslashes reach Notepad as they
+            ' are where the argument line is read as a shell reads it (Mono).
             FName = LogDirectory & "\" & LogFileName & "3.log"
             If System.IO.File.Exists(FName) Then
-                System.Diagnostics.Process.Start("notepad.exe", FName)
+                System.Diagnostics.Process.Start("notepad.exe", """" & FName & """")
             End If
             FName = LogDirectory & "\" & LogFileName & "2.log"
             If System.IO.File.Exists(FName) Then
-                System.Diagnostics.Process.Start("notepad.exe", FName)
+                System.Diagnostics.Process.Start("notepad.exe", """" & FName & """")
             End If
             FName = LogDirectory & "\" & LogFileName & "1.log"
 
-            System.Diagnostics.Process.Start("notepad.exe", FName)
+            System.Diagnostics.Process.Start("notepad.exe", """" & FName & """")
         End If
     End Function
     Private Sub MenuItem5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem5.Click
@@ -381,7 +382,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub MenuItem11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem11.Click
-        System.Diagnostics.Process.Start("notepad.exe", SystemSettings.Paths.Settings & "\" & settings.AccountsAppID & "_XML_API_mappings.xml")
+        System.Diagnostics.Process.Start("notepad.exe", """" & SystemSettings.Paths.Settings & "\" & settings.AccountsAppID & "_XML_API_mappings.xml""")
 
     End Sub
 

@@ -202,6 +202,9 @@ Public Class frmSettings
                     Dim selCompanyName As String = ""
                     Dim selver As String = ""
 
+                    ' ShowCompanySelection hands back name, code and site, so selCompanyDir takes the
+                    ' name and selCompanyName the code: the field reads "code, name", and OpenToolkit
+                    ' and the export take the code before the comma.
                     Globals.sageOnLine.ShowCompanySelection(selCompanyDir, selCompanyName, selver)
                     If Globals.sageOnLine.getLastErrorMessage <> "" Then
                         MsgBox("Error:" + Globals.sageOnLine.getLastErrorMessage)
@@ -210,7 +213,7 @@ Public Class frmSettings
                     End If
 
                 ' This form is hidden while the company dialog is open, then shown again. The
-                ' field is always written as "name, dir".
+                ' field is written as "code, name", as above.
                 Case "50"
                     Dim selCompanyDir As String = ""
                     Dim selCompanyName As String = ""

@@ -71,6 +71,8 @@ Public Class frmSettingsExport
     End Sub
 
     Private Sub frmSettingsExport_Load(sender As Object, e As EventArgs) Handles Me.Load
+        ' Filling the controls raises TextChanged; listboxHasChanged below lets saveCriteria save again.
+        inhibSave = True
         saveAndLoad(False)
         Me.Text = "Export Settings V" + Tools.Text.RemoveLastWord(My.Application.Info.Version.ToString, ".")
         LabelSelectedColumns.Text = ""

@@ -523,7 +523,8 @@ SkipServerCheck:
             Dim Url As String
 
 
-            Url = "https://www.support-server.example/Software/TockServer.aspx"
+            ' XMLAPI_SYNC_SERVER points the ping at another server, as it does the settings sync.
+            Url = If(Environment.GetEnvironmentVariable("XMLAPI_SYNC_SERVER"), "https://www.support-server.example") & "/Software/TockServer.aspx"
             Url = Url + "?compid=" + Tock_email_company_id + "&prodid=" + Tock_email_product_id + "&compname=" + My.Computer.Name + "&every=" & EveryXminutes
             If TestServerSendEmail Then Url = Url + "&test="
             TockServer = (GetURL(Left(Url, 2048)))

@@ -85,7 +85,7 @@ Public Class sftpClass
 
                 ' Open the file on the server.
                 Dim handle2 As String
-                handle2 = sftp.OpenFile(oneFile.Filename, "readOnly", "openExisting")
+                handle2 = sftp.OpenFile(remoteFolder & "/" & oneFile.Filename, "readOnly", "openExisting")
                 If (sftp.LastMethodSuccess <> True) Then
                     StatusOrErrorTxt = "SFTP OpenFile:" & oneFile.Filename & vbCrLf & sftp.LastErrorText
                     Exit Function
@@ -109,7 +109,7 @@ Public Class sftpClass
                 If onTest = False Then
                     ' The delete only follows a successful download and close, so a file is never
                     ' removed from the server without a local copy.
-                    success = sftp.RemoveFile(oneFile.Filename)
+                    success = sftp.RemoveFile(remoteFolder & "/" & oneFile.Filename)
                     If (success <> True) Then
                         StatusOrErrorTxt = "SFTP RemoveFile:" & oneFile.Filename & vbCrLf & sftp.LastErrorText
                         Exit Function

@@ -114,7 +114,7 @@ Partial Public Class transactionObj50Class
             ' The cached outstanding amount is reduced only when every allocation succeeded, so
             ' later matches in this run see the reduced balance.
             ostBillLine.OutStandingAmountInCurrency -= totalAllocated
-            Status.LogAndRecordActivityMessage("Allocated " + ImportTransHeader.THPayRecieptNumber + " " + amount.ToString("#,##0.00") + " leaving " + ostBillLine.OutStandingAmountInCurrency.ToString("#,##0.00") + " outstanding.")
+            Status.LogAndRecordActivityMessage("Allocated " + ImportTransHeader.THPayRecieptNumber + " " + totalAllocated.ToString("#,##0.00") + " leaving " + ostBillLine.OutStandingAmountInCurrency.ToString("#,##0.00") + " outstanding.")
         Else
             DataErrorText = " Problem allocating, SR" + ImportTransHeader.THPayRecieptNumber + " -> SI" & invno & " " & allocated & " of " & hasData & " lines allocated. Please resolve manually."
             Status.LogAndRecordActivityMessage(DataErrorText)

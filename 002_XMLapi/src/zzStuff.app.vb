@@ -61,6 +61,11 @@ Partial Friend Class zzFile
     Public Sub ExecuteProcess(commandLine As String, Optional waitForExit As Boolean = False, Optional hidden As Boolean = False)
         Try
             Dim info As New ProcessStartInfo(commandLine)
+            ' Off Windows a folder, document or address goes to the desktop's opener, xdg-open,
+            ' with the path's backslashes as slashes.
+            If Path.DirectorySeparatorChar = "/"c AndAlso (commandLine.Contains("://") Or Directory.Exists(commandLine) Or IO.File.Exists(commandLine)) Then
+                info = New ProcessStartInfo("xdg-open", """" & commandLine.Replace("\", "/") & """")
+            End If
             info.UseShellExecute = True
             If hidden Then info.WindowStyle = ProcessWindowStyle.Hidden
             Dim p As Process = Process.Start(info)
@@ -386,7 +391,15 @@ Friend Class zzRegistry
 End Class
 
 Friend Class zzInternet
-    Public Tock_email_company_id As String = ""
+    ''' <summary>
+    ''' The licence client's company id for the ping; "" before the client is made.
+    ''' </summary>
+    Public ReadOnly Property Tock_email_company_id As String
+        Get
+            If IsNothing(GardetiaServer) Then Return ""
+            Return GardetiaServer.Tock_email_company_id
+        End Get
+    End Property
     Public Tock_email_if_no_contact_for_x_hours As String = ""
 
     ''' <summary>
@@ -421,6 +434,9 @@ Friend Class zzInternet
 End Class
 
 Friend Class zzMail
+    ''' <summary>The port of the SMTP server that SMTPServer names.</summary>
+    Public SMTPPort As Integer = 25
+
     ''' <summary>
     ''' Sends one message through the SMTP server on this machine. False, with the error logged,
     ''' when it cannot be sent.
@@ -436,7 +452,7 @@ Friend Class zzMail
                 message.Subject = subject
                 message.Body = body
                 message.IsBodyHtml = isHtml
-                Using client As New Mail.SmtpClient(SMTPServer)
+                Using client As New Mail.SmtpClient(SMTPServer, SMTPPort)
                     client.Send(message)
                 End Using
             End Using

@@ -110,10 +110,15 @@ Namespace SageDataObjectStandIn
             Engine = e
         End Sub
 
-        ''' <summary>Opens the company folder. User and password are not checked.</summary>
+        ''' <summary>
+        ''' Opens the company folder. A company with users has users.txt in its folder, one "name TAB password" a line:
+        ''' then only a user and password listed there open it. Without that file user and password are not checked.
+        ''' </summary>
         Public Function Connect(path As String, Optional user As String = "", Optional password As String = "", Optional name As String = "") As Boolean
             Disconnect()
             If Not SdoEngine.IsCompanyFolder(path) Then Return Fail("No company data found in '" & path & "'.")
+            Dim users = IO.Path.Combine(path, "users.txt")
+            If File.Exists(users) AndAlso Not File.ReadAllLines(users).Contains(user & vbTab & password) Then Return Fail("Invalid user name or password.")
             folder = IO.Path.GetFullPath(path)
             Engine.LastError.Text = ""
             Return True

@@ -220,6 +220,10 @@ Namespace SageDataObjectStandIn
 
         Public Function AddNew() As Boolean
             Fields.SetFrom(Nothing)
+            ' A new record holds the fields its table's records hold, empty (text "", numbers 0, False), as the data objects' do.
+            For Each kv In Tbl.Rows.SelectMany(Function(r) r.Data)
+                If Not Fields.Data.ContainsKey(kv.Key) AndAlso Not TypeOf kv.Value Is Date Then Fields.Data(kv.Key) = If(TypeOf kv.Value Is String, "", If(TypeOf kv.Value Is Boolean, CObj(False), Convert.ChangeType(0, kv.Value.GetType)))
+            Next
             If linkField IsNot Nothing Then Fields.Data(linkField) = linkValue
             mode = 2
             Return True
