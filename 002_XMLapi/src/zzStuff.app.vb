@@ -120,13 +120,7 @@ Partial Friend Class zzText
     ''' The text between the first startChr and the next endChr; "" when startChr is not there.
     ''' </summary>
     Public Function ExtractCodeInside(s As String, startChr As String, endChr As String) As String
-        If IsNothing(s) Then Return ""
-        Dim p As Integer = s.IndexOf(startChr, StringComparison.Ordinal)
-        If p < 0 Then Return ""
-        p += startChr.Length
-        Dim q As Integer = s.IndexOf(endChr, p, StringComparison.Ordinal)
-        If q < 0 Then Return s.Substring(p)
-        Return s.Substring(p, q - p)
+        Return Globals.Tools.Tags.HTMLGetSection(startChr, s, endChr)
     End Function
 
     ''' <summary>
