@@ -19,12 +19,7 @@ Public MustInherit Class LibraryTestBase
     Protected acc As New sage200online
 
     Protected Sub New()
-        Dim shipped As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "APIData")
-        For Each f As String In Directory.GetFiles(shipped, "*", SearchOption.AllDirectories)
-            Dim target As String = DataFolder & f.Substring(shipped.Length)
-            Directory.CreateDirectory(Path.GetDirectoryName(target))
-            File.Copy(f, target)
-        Next
+        ProgramTestBase.CopyFolder(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "APIData"), DataFolder)
         Environment.SetEnvironmentVariable("APICLIENT_DATA_FOLDER", DataFolder)
         acc.initialise("XMLapi.Tests", CacheFolder, 60, False)
         Assert.True(acc.ChangeOrOpenCompany("ACME01", False), acc.getLastErrorMessage())

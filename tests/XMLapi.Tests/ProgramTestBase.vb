@@ -78,7 +78,7 @@ Public MustInherit Class ProgramTestBase
         OpenCloseSDKTimer = New ZOpenCloseSDKTimer(MainForm)
     End Sub
 
-    Protected Shared Sub CopyFolder(source As String, target As String)
+    Friend Shared Sub CopyFolder(source As String, target As String)
         For Each f As String In Directory.GetFiles(source, "*", SearchOption.AllDirectories)
             Dim t As String = target & f.Substring(source.Length)
             Directory.CreateDirectory(Path.GetDirectoryName(t))
