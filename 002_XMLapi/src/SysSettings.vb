@@ -91,6 +91,12 @@ Public Class SysSettings : Inherits xmlSettingsClass
         xml = xml + "   <useSSH>" + CStr(sft.useSSH) + "</useSSH>" + vbCrLf
         xml = xml + "</import_from_sftp>" + vbCrLf
 
+        Dim tr As translateSettingClass = Me.Translator
+        xml = xml + "<Translator>" + vbCrLf
+        xml = xml + "   <file_of_type>" + tr.file_of_type + "</file_of_type>" + vbCrLf
+        xml = xml + "   <execute>" + tr.execute + "</execute>" + vbCrLf
+        xml = xml + "</Translator>" + vbCrLf
+
         xml = xml + "</XMLeGateway>" + vbCrLf
 
         Globals.Tools.file.WriteTextToFile(SettingFileName, xml, -1, -1)
@@ -198,6 +204,11 @@ Public Class SysSettings : Inherits xmlSettingsClass
         f.do_every_x_mins = NullToZero(PersistantSettings.GetSetting(section, "do_every_x_mins", "0"), 0)
         tstr = PersistantSettings.GetSetting(section, "useSSH", "")
         If getBooleanValue(tstr) Then f.useSSH = True
+
+        Dim tr As translateSettingClass = Me.Translator
+        section = "Translator"
+        tr.file_of_type = PersistantSettings.GetSetting(section, "file_of_type", "")
+        tr.execute = PersistantSettings.GetSetting(section, "execute", "")
 
 
         Dim h As TransactionSettingClass = Me.TransactionSetting

@@ -147,7 +147,7 @@ Module main
             SystemSettings.LoadSettings(SystemSettings, SystemSettings.Paths.Settings + "\" + settings.AccountsAppID + "_XML_API_Settings.xml", SystemSettings.Paths.Settings + "\" + settings.AccountsAppID + "_XML_API_mappings.xml", SystemSettings.Paths.Settings + "\" + settings.AccountsAppID + "_XML_API_SettingsPro.xml")
 
             ' Directory paths
-            If InStr(SystemSettings.GeneralSetting.XMLFilePath, ":") = 0 And InStr(SystemSettings.GeneralSetting.XMLFilePath, "\\") = 0 Then
+            If InStr(SystemSettings.GeneralSetting.XMLFilePath, ":") = 0 And InStr(SystemSettings.GeneralSetting.XMLFilePath, "\\") = 0 And Not Path.IsPathRooted(SystemSettings.GeneralSetting.XMLFilePath) Then
                 ' no path defined - should this be in the settings - really?
                 SystemSettings.GeneralSetting.XMLFilePath = MainDir + "\IN"
             End If
@@ -251,94 +251,7 @@ Module main
             frmThatsMe.Label1.Text = "Starting directory monitoring"
             Application.DoEvents()
 
-            Try
-
-                watchXMLDirectory = New FileSystemWatcher
-                watchXMLDirectory.Path = SystemSettings.GeneralSetting.XMLFilePath
-                watchXMLDirectory.NotifyFilter =
-                    (NotifyFilters.FileName Or
-                     NotifyFilters.DirectoryName Or
-                     NotifyFilters.LastWrite Or
-                     NotifyFilters.LastAccess)
-
-                watchSystemSettings = New FileSystemWatcher
-                watchSystemSettings.Path = SystemSettings.Paths.Settings
-                watchSystemSettings.NotifyFilter =
-                    (NotifyFilters.FileName Or
-                         NotifyFilters.DirectoryName Or
-                         NotifyFilters.LastWrite Or
-                         NotifyFilters.LastAccess)
-
-
-                InhibitDirectory = New FileSystemWatcher
-                InhibitDirectory.Path = SystemSettings.Paths.InhibitDirectory
-                InhibitDirectory.NotifyFilter =
-                (NotifyFilters.FileName Or
-                    NotifyFilters.DirectoryName Or
-                    NotifyFilters.LastWrite Or
-                    NotifyFilters.LastAccess)
-
-                If SystemSettings.Translator.file_of_type <> "" And SystemSettings.Translator.execute <> "" Then
-                    watchTranslatorDirectory = New FileSystemWatcher
-                    watchTranslatorDirectory.Path = SystemSettings.GeneralSetting.XMLFilePath
-                    watchTranslatorDirectory.NotifyFilter =
-                        (NotifyFilters.FileName Or
-                         NotifyFilters.DirectoryName Or
-                         NotifyFilters.LastWrite Or
-                         NotifyFilters.LastAccess)
-
-                    watchTranslatorDirectory.Filter = SystemSettings.Translator.file_of_type
-
-                    AddHandler watchTranslatorDirectory.Created, New FileSystemEventHandler(AddressOf watchwatchTranslatorDirectoryHaveChanged)
-
-                    watchTranslatorDirectory.EnableRaisingEvents = True
-
-                End If
-
-                AddHandler watchXMLDirectory.Changed, New FileSystemEventHandler(AddressOf watchwatchXMLDirectoryHaveChanged)
-                AddHandler watchXMLDirectory.Created, New FileSystemEventHandler(AddressOf watchwatchXMLDirectoryHaveChanged)
-
-                AddHandler watchSystemSettings.Created, New FileSystemEventHandler(AddressOf watchSystemSettingsDirectoryHaveChanged)
-                AddHandler watchSystemSettings.Changed, New FileSystemEventHandler(AddressOf watchSystemSettingsDirectoryHaveChanged)
-
-                AddHandler InhibitDirectory.Deleted, New FileSystemEventHandler(AddressOf InhibitDirectoryHaveChanged)
-                AddHandler InhibitDirectory.Created, New FileSystemEventHandler(AddressOf InhibitDirectoryHaveChanged)
-
-                If SystemSettings.GeneralSetting.ImportAutomatically Then
-                    watchXMLDirectory.EnableRaisingEvents = True
-                    watchXMLDirectory.Filter = "*.xml"
-                    Status.LogAndRecordActivityMessage("Will import, in 60 secs, when XML files hit " + SystemSettings.GeneralSetting.XMLFilePath)   ' start watching
-
-                    If SystemSettings.ImportFromMail.bymail_do_every_x_mins <> 0 Then
-                        Status.LogAndRecordActivityMessage("Get mail every " & SystemSettings.ImportFromMail.bymail_do_every_x_mins & " mins")
-                    End If
-
-                    Status.LogAndRecordActivityMessage("Will shut down between " & SystemSettings.GeneralSetting.close_between_hour_start & " - " & SystemSettings.GeneralSetting.close_between_hour_end & " hours for backup")
-
-                Else
-                    Status.LogAndRecordActivityMessage("Wait for user to press [IMPORT] button")
-                End If
-
-                watchSystemSettings.EnableRaisingEvents = True
-
-
-                InhibitDirectory.EnableRaisingEvents = True
-
-                'setting locks to monitor directory -- if program is running for a while and a user changes the settings. 
-
-                Status.LogAndRecordActivityMessage("XML API Field mappings defined in " + SystemSettings.GeneralSetting.DataMappaingsDB)
-
-                If ErrMessage <> "" Then
-                    ' need to write this to status log
-                    Status.LogAndRecordActivityMessage(ErrMessage)
-                End If
-
-
-                Status.LogAndRecordActivityMessage("System Initialised " + Globals.ApplicationVersion)
-
-            Catch ex As Exception
-
-            End Try
+            StartDirectoryMonitoring(ErrMessage)
 
             frmThatsMe.Label1.Text = "Reading settings"
             Application.DoEvents()
@@ -373,6 +286,102 @@ Module main
 
     End Sub
 
+    ''' <summary>
+    ''' Watches the IN, Settings and Inhibit folders, and the translator's files in IN, as the start
+    ''' sets them up.
+    ''' </summary>
+    Sub StartDirectoryMonitoring(ErrMessage As String)
+        Try
+
+            watchXMLDirectory = New FileSystemWatcher
+            ' Paths with this system's folder separator: under Mono a watcher on a path with backslashes raises no events.
+        watchXMLDirectory.Path = SystemSettings.GeneralSetting.XMLFilePath.Replace("\", Path.DirectorySeparatorChar)
+            watchXMLDirectory.NotifyFilter =
+                (NotifyFilters.FileName Or
+                 NotifyFilters.DirectoryName Or
+                 NotifyFilters.LastWrite Or
+                 NotifyFilters.LastAccess)
+
+            watchSystemSettings = New FileSystemWatcher
+            watchSystemSettings.Path = SystemSettings.Paths.Settings.Replace("\", Path.DirectorySeparatorChar)
+            watchSystemSettings.NotifyFilter =
+                (NotifyFilters.FileName Or
+                     NotifyFilters.DirectoryName Or
+                     NotifyFilters.LastWrite Or
+                     NotifyFilters.LastAccess)
+
+
+            InhibitDirectory = New FileSystemWatcher
+            InhibitDirectory.Path = SystemSettings.Paths.InhibitDirectory.Replace("\", Path.DirectorySeparatorChar)
+            InhibitDirectory.NotifyFilter =
+            (NotifyFilters.FileName Or
+                NotifyFilters.DirectoryName Or
+                NotifyFilters.LastWrite Or
+                NotifyFilters.LastAccess)
+
+            If SystemSettings.Translator.file_of_type <> "" And SystemSettings.Translator.execute <> "" Then
+                watchTranslatorDirectory = New FileSystemWatcher
+                watchTranslatorDirectory.Path = SystemSettings.GeneralSetting.XMLFilePath.Replace("\", Path.DirectorySeparatorChar)
+                watchTranslatorDirectory.NotifyFilter =
+                    (NotifyFilters.FileName Or
+                     NotifyFilters.DirectoryName Or
+                     NotifyFilters.LastWrite Or
+                     NotifyFilters.LastAccess)
+
+                watchTranslatorDirectory.Filter = SystemSettings.Translator.file_of_type
+
+                AddHandler watchTranslatorDirectory.Created, New FileSystemEventHandler(AddressOf watchwatchTranslatorDirectoryHaveChanged)
+
+                watchTranslatorDirectory.EnableRaisingEvents = True
+
+            End If
+
+            AddHandler watchXMLDirectory.Changed, New FileSystemEventHandler(AddressOf watchwatchXMLDirectoryHaveChanged)
+            AddHandler watchXMLDirectory.Created, New FileSystemEventHandler(AddressOf watchwatchXMLDirectoryHaveChanged)
+
+            AddHandler watchSystemSettings.Created, New FileSystemEventHandler(AddressOf watchSystemSettingsDirectoryHaveChanged)
+            AddHandler watchSystemSettings.Changed, New FileSystemEventHandler(AddressOf watchSystemSettingsDirectoryHaveChanged)
+
+            AddHandler InhibitDirectory.Deleted, New FileSystemEventHandler(AddressOf InhibitDirectoryHaveChanged)
+            AddHandler InhibitDirectory.Created, New FileSystemEventHandler(AddressOf InhibitDirectoryHaveChanged)
+
+            If SystemSettings.GeneralSetting.ImportAutomatically Then
+                watchXMLDirectory.EnableRaisingEvents = True
+                watchXMLDirectory.Filter = "*.xml"
+                Status.LogAndRecordActivityMessage("Will import, in 60 secs, when XML files hit " + SystemSettings.GeneralSetting.XMLFilePath)   ' start watching
+
+                If SystemSettings.ImportFromMail.bymail_do_every_x_mins <> 0 Then
+                    Status.LogAndRecordActivityMessage("Get mail every " & SystemSettings.ImportFromMail.bymail_do_every_x_mins & " mins")
+                End If
+
+                Status.LogAndRecordActivityMessage("Will shut down between " & SystemSettings.GeneralSetting.close_between_hour_start & " - " & SystemSettings.GeneralSetting.close_between_hour_end & " hours for backup")
+
+            Else
+                Status.LogAndRecordActivityMessage("Wait for user to press [IMPORT] button")
+            End If
+
+            watchSystemSettings.EnableRaisingEvents = True
+
+
+            InhibitDirectory.EnableRaisingEvents = True
+
+            'setting locks to monitor directory -- if program is running for a while and a user changes the settings. 
+
+            Status.LogAndRecordActivityMessage("XML API Field mappings defined in " + SystemSettings.GeneralSetting.DataMappaingsDB)
+
+            If ErrMessage <> "" Then
+                ' need to write this to status log
+                Status.LogAndRecordActivityMessage(ErrMessage)
+            End If
+
+
+            Status.LogAndRecordActivityMessage("System Initialised " + Globals.ApplicationVersion)
+
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
     Function LogToStatus(ByVal text As String, Optional ByVal DontLogToDB As Integer = 0)
 
         SyncLock (UpdateScreenlock)
@@ -399,7 +408,8 @@ Module main
         Dim filename As String = e.Name
         Dim execute As String = SystemSettings.Translator.execute
 
-        Tools.file.ExecuteProcess(execute.Replace("_filename_", filename), 0, -1)
+        ' The translator runs in the watched folder, where the bare file name is found.
+        Tools.file.ExecuteProcess(execute.Replace("_filename_", filename), 0, -1, CType(source, FileSystemWatcher).Path)
     End Sub
 
     Sub watchSystemSettingsDirectoryHaveChanged(ByVal source As Object, ByVal e As FileSystemEventArgs)

@@ -57,15 +57,22 @@ Partial Friend Class zzFile
 
     ''' <summary>
     ''' Runs a command line, or opens a folder or document with the program the system has for it.
+    ''' A command line that is no folder, document or address runs its first word (or quoted part)
+    ''' with the rest as arguments, in workingDirectory when one is given.
     ''' </summary>
-    Public Sub ExecuteProcess(commandLine As String, Optional waitForExit As Boolean = False, Optional hidden As Boolean = False)
+    Public Sub ExecuteProcess(commandLine As String, Optional waitForExit As Boolean = False, Optional hidden As Boolean = False, Optional workingDirectory As String = "")
         Try
             Dim info As New ProcessStartInfo(commandLine)
+            Dim program As RegularExpressions.Match = RegularExpressions.Regex.Match(commandLine, "^(""[^""]+""|\S+)\s+(.*)$")
+            Dim isDocument As Boolean = commandLine.Contains("://") Or Directory.Exists(commandLine) Or IO.File.Exists(commandLine)
             ' Off Windows a folder, document or address goes to the desktop's opener, xdg-open,
             ' with the path's backslashes as slashes.
-            If Path.DirectorySeparatorChar = "/"c AndAlso (commandLine.Contains("://") Or Directory.Exists(commandLine) Or IO.File.Exists(commandLine)) Then
+            If Path.DirectorySeparatorChar = "/"c AndAlso isDocument Then
                 info = New ProcessStartInfo("xdg-open", """" & commandLine.Replace("\", "/") & """")
+            ElseIf program.Success And Not isDocument Then
+                info = New ProcessStartInfo(program.Groups(1).Value.Trim(""""c), program.Groups(2).Value)
             End If
+            info.WorkingDirectory = workingDirectory
             info.UseShellExecute = True
             If hidden Then info.WindowStyle = ProcessWindowStyle.Hidden
             Dim p As Process = Process.Start(info)
