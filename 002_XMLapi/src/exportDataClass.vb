@@ -60,7 +60,6 @@ Public Class exportDataClass
                 If Not compName = "" And Not compName.StartsWith("#INVALID") Then
                     ' Must be set before getFilename, which puts this code into every CSV name.
                     lastOLECode = thisCode
-                    Dim codename = ""
 
                     Status.LogAndRecordActivityMessage("Export Company " & thisCode & ", " & compName)
                     Select Case AccountsAppID
@@ -74,31 +73,7 @@ Public Class exportDataClass
                             End If
                     End Select
 
-                    ' The empty codename starts at the first table. Each later call resumes after
-                    ' the previous codename.
-                    While settings.exporttables.loadNextCode(codename)
-                        codename = settings.exporttables.currentRec.codename
-
-                        If settings.general.selectedTableList.Contains(codename) Then
-
-
-                            Select Case AccountsAppID
-                                Case "200STD", "200EXT"
-                                    ' These IDs export no tables.
-                                    Continue While
-                                Case "50"
-                                    ' The format settings are copied before every table, so the
-                                    ' exporter always sees the current ones.
-                                    acc.exportFormat_dp = export.settings.general.exportFormat_dp
-                                    acc.exportFormat_True = export.settings.general.exportFormat_True
-                                    acc.exportFormat_False = export.settings.general.exportFormat_False
-                                    acc.exportFormat_Date = export.settings.general.exportFormat_Date
-                                    exSage50.exportDataForHourAndCode50(exportNo, codename, getFilename(codename))
-
-                            End Select
-                        End If
-
-                    End While
+                    exportTablesOfCompany(exportNo, AccountsAppID, exSage50)
                 Else
                     Status.LogAndRecordErrorMessage("Company code '" & thisCode & "' could not be opened for Export user name " & XMLapi.SystemSettings.GeneralSetting.UserName & " passwords must be same for all companies", "")
                 End If
@@ -123,6 +98,38 @@ Public Class exportDataClass
             ' Any exception skips the remaining companies, finished.txt and the upload.
             Status.LogAndRecordErrorMessage("ErrorMessage: " & ex.Message & vbCrLf & vbCrLf & " at Possition " & LastErrorPosition & vbCrLf & " at Possition2 " & LastErrorPosition2, "")
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Exports the ticked tables of the company just opened, once it has passed the Pro check.
+    ''' </summary>
+    Sub exportTablesOfCompany(exportNo As Long, AccountsAppID As String, exSage50 As exportSage50)
+        Dim codename = ""
+        ' The empty codename starts at the first table. Each later call resumes after
+        ' the previous codename.
+        While settings.exporttables.loadNextCode(codename)
+            codename = settings.exporttables.currentRec.codename
+
+            If settings.general.selectedTableList.Contains("," & codename & ",") Then
+
+
+                Select Case AccountsAppID
+                    Case "200STD", "200EXT"
+                        ' These IDs export no tables.
+                        Continue While
+                    Case "50"
+                        ' The format settings are copied before every table, so the
+                        ' exporter always sees the current ones.
+                        acc.exportFormat_dp = export.settings.general.exportFormat_dp
+                        acc.exportFormat_True = export.settings.general.exportFormat_True
+                        acc.exportFormat_False = export.settings.general.exportFormat_False
+                        acc.exportFormat_Date = export.settings.general.exportFormat_Date
+                        exSage50.exportDataForHourAndCode50(exportNo, codename, getFilename(codename))
+
+                End Select
+            End If
+
+        End While
     End Sub
 
     ''' <summary>

@@ -466,6 +466,7 @@ Partial Public Class frmMain
         Else
             If LastHour <> Hour(Now) And Not ShutDown Then
                 Dim cs As New GardetiaSyncSettings(LogDirectory)
+                cs.getFileDatesFromServer(GardetiaServer.ProgramName, GardetiaServer.LicenseNo)
                 cs.sendLastSectionOfIfChanged("Error1.log", "Errors", LogDirectory, 2)
                 cs.sendLastSectionOfIfChanged("Warning1.log", "Warning", LogDirectory, 2)
 

@@ -11,9 +11,9 @@ Public Class frmSelectCols
 
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
         returnedColumns = saveExportColumnsFromCheckListBox(CheckedListBox1)
-        ' Hiding keeps the form alive so the caller can read returnedColumns; Cancel leaves it
-        ' unchanged.
-        Me.Hide()
+        ' Closing a dialog keeps the form object, so the caller can still read returnedColumns;
+        ' Cancel leaves it unchanged.
+        Me.Close()
     End Sub
 
     Private Sub CheckedListBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CheckedListBox1.SelectedIndexChanged
@@ -68,12 +68,12 @@ Public Class frmSelectCols
     End Function
 
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
 
         returnedColumns = saveExportColumnsFromCheckListBox(CheckedListBox1, True)
-        Me.Hide()
+        Me.Close()
     End Sub
 End Class

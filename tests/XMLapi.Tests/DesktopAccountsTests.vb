@@ -15,20 +15,6 @@ Public Class DesktopAccountsTests
         File.WriteAllText(DataFolder & "\Second\company.txt", "Demo Second Ltd")
     End Sub
 
-    ''' <summary>Runs act with a handler that, once a visible form of type T is up, hands it to answer.</summary>
-    Private Sub WithDialog(Of T As Form)(answer As Action(Of T), act As Action)
-        Dim h As EventHandler = Sub()
-                                    Dim frm = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible)
-                                    If frm IsNot Nothing Then answer(frm)
-                                End Sub
-        AddHandler Application.Idle, h
-        Try
-            act()
-        Finally
-            RemoveHandler Application.Idle, h
-        End Try
-    End Sub
-
     <Fact>
     Public Sub CompanyList_ShowsTheDemoAndAnAddedCompanyWithItsOwnCode()
         Assert.Equal("DEMO01=Demo Company Ltd", acc.GetCompanyCommaListToDisplay())

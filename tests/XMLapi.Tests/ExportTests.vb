@@ -21,16 +21,13 @@ Public Class ExportTests
         End With
     End Sub
 
-    ''' <summary>export.exportDataForHour from behind the Pro check (exportDataClass.vb:77-112) for DEMO01.</summary>
+    ''' <summary>export.exportDataForHour from behind the Pro check (exportDataClass.vb:65-74) for DEMO01.</summary>
     Private Sub ExportBehindProCheck(exportNo As Long)
         Assert.Equal("Demo Company Ltd", OpenCloseSDKTimer.OpenToolkit("DEMO01", "", ""))
         GetType(exportDataClass).GetField("lastOLECode", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(export, "DEMO01")
         export.settings.exporttables.loadByCode(False)
-        Dim ex As New exportSage50, code As String = ""
-        While export.settings.exporttables.loadNextCode(code)
-            code = export.settings.exporttables.currentRec.codename
-            If export.settings.general.selectedTableList.Contains(code) Then ex.exportDataForHourAndCode50(exportNo, code, export.getFilename(code))
-        End While
+        Dim ex As New exportSage50
+        export.exportTablesOfCompany(exportNo, "50", ex)
         ex.exportDataForHourAndCode50(exportNo, "doAllStuffAtEnd", "")
     End Sub
 
@@ -45,10 +42,13 @@ Public Class ExportTests
         importFiles.ImportAllFilesInDirectory(True)
         export.settings.exporttables.loadByCode("customer")
         export.settings.exporttables.currentRec.criteria = New exportTablesClass.exportTableCriteriaRecClass With {.Columns = "CuCode,CuName,CuCreditLimit,CuTermsAgreed"}
+        ' product is left unticked, productlevel stays ticked.
+        export.settings.general.selectedTableList = export.settings.general.selectedTableList.Replace(",product,", ",")
         ExportBehindProCheck(1)
-        For Each t As String In {"currency", "tax", "country", "nominal", "department", "customer", "supplier", "priceLists", "prices", "product", "project", "TransHist", "TransHistLines"}
+        For Each t As String In {"currency", "tax", "country", "nominal", "department", "customer", "supplier", "priceLists", "prices", "project", "TransHist", "TransHistLines"}
             Assert.NotNull(Csv(t))
         Next
+        Assert.Null(Csv("product"))
         Assert.Null(Csv("productlevel"))
         Assert.StartsWith("""CuCode"",""CuName"",""CuCreditLimit"",""CuTermsAgreed""", Csv("customer"))
         Assert.Contains("""NEW001"",""New, Customer Ltd"",2500.500,""Yes""", Csv("customer"))
@@ -100,6 +100,12 @@ Public Class ExportTests
         f.CheckedListBox1.SetItemChecked(0, False)
         f.CheckedListBox1.SelectedIndex = 5
         f.ComboBoxCondition.Text = "CuCode" : f.ComboBoxComparison.Text = "begins with" : f.TextConditionValue.Text = "AB"
+        ' The columns are chosen in their dialog, ended with its OK; the screen is usable again.
+        WithDialog(Of frmSelectCols)(Sub(c)
+                                         For i As Integer = 0 To c.CheckedListBox1.Items.Count - 1 : c.CheckedListBox1.SetItemChecked(i, i < 2) : Next
+                                         c.Button3.PerformClick()
+                                     End Sub, AddressOf f.ButtonSelectedColumns.PerformClick)
+        Assert.True(f.Enabled)
         f.Button3.PerformClick()
         Dim s As New exportSettingsClass
         s.SetSettingsFolderAndName(Root & "\Settings", "50_XML_API_Export_Settings.xml")
@@ -109,6 +115,7 @@ Public Class ExportTests
         Assert.StartsWith(",tax,country,", s.general.selectedTableList)
         Assert.True(s.exporttables.loadByCode("customer"))
         Assert.Equal("begins with AB", s.exporttables.currentRec.criteria.Comparison & " " & s.exporttables.currentRec.criteria.ConValue)
+        Assert.Equal(",CuCode,CuName,", s.exporttables.currentRec.criteria.Columns)
 
         f = New frmSettingsExport
         f.Show()

@@ -14,20 +14,6 @@ Imports XMLapi.Globals
 Public Class OnlineAndSyncTests
     Inherits ProgramTestBase
 
-    ''' <summary>Runs act while answering the first visible dialog of type T with answer.</summary>
-    Private Shared Sub WithDialog(Of T As Form)(answer As Action(Of T), act As Action)
-        Dim h As EventHandler = Sub()
-                                    Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible)
-                                    If f IsNot Nothing Then answer(f)
-                                End Sub
-        AddHandler Application.Idle, h
-        Try
-            act()
-        Finally
-            RemoveHandler Application.Idle, h
-        End Try
-    End Sub
-
     <Fact>
     Public Sub Online200STD_ListsPicksInSettingsAndOpensTheCompany()
         CopyFolder(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "APIData"), Root & "/APIData")
@@ -93,6 +79,15 @@ Public Class OnlineAndSyncTests
                 GardetiaServer = New norvoTroServer("XMLAPI", Root) With {.Tock_email_company_id = "123", .Tock_email_product_id = "XMLAPI"}
                 Tools.Internet.TockServer()
                 Assert.StartsWith("?compid=123&prodid=XMLAPI", File.ReadAllText(server.Folder & "/tock.log"))
+
+                ' The main screen's hourly log upload goes to the licence too.
+                GardetiaServer.LicenseNo = "123"
+                File.Delete(held & "Errors.txt") : File.Delete(held & "Errors.date")
+                Status.LogAndRecordErrorMessage("Later error")
+                SystemSettings.GeneralSetting.close_between_hour_start = 0 : SystemSettings.GeneralSetting.close_between_hour_end = 0
+                GetType(frmMain).GetField("LastHour", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(MainForm, CLng(If(Hour(Now) = 23, 22, Hour(Now) + 1)))
+                GetType(frmMain).GetMethod("Timer1_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MainForm, {Nothing, EventArgs.Empty})
+                Assert.Contains("Later error", File.ReadAllText(held & "Errors.txt"))
             Finally
                 Chilkat.Unlock.UnlockedForTests = False
                 Environment.SetEnvironmentVariable("XMLAPI_SYNC_SERVER", Nothing)

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Windows.Forms
 Imports XMLapi
 Imports XMLapi.Globals
 
@@ -76,6 +77,20 @@ Public MustInherit Class ProgramTestBase
         mappings.setFilename(SystemSettings.Paths.Settings & "\50_XML_API_mappings.xml")
         xmlObj.readInSettings()
         OpenCloseSDKTimer = New ZOpenCloseSDKTimer(MainForm)
+    End Sub
+
+    ''' <summary>Runs act while answering the first visible dialog of type T with answer.</summary>
+    Protected Shared Sub WithDialog(Of T As Form)(answer As Action(Of T), act As Action)
+        Dim h As EventHandler = Sub()
+                                    Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible)
+                                    If f IsNot Nothing Then answer(f)
+                                End Sub
+        AddHandler Application.Idle, h
+        Try
+            act()
+        Finally
+            RemoveHandler Application.Idle, h
+        End Try
     End Sub
 
     Friend Shared Sub CopyFolder(source As String, target As String)
