@@ -150,12 +150,8 @@ Public Class OnlineAndSyncTests
         File.WriteAllText(LogDirectory & "\Error2.log", "older")
         Tools.logs.LogErrorMessage("newer")
         WithDialog(Of Form)(Sub(f) If f IsNot MainForm Then f.Close(), AddressOf MainForm.MenuItem5.PerformClick)
-        Dim opened() As String = {}
-        For i As Integer = 1 To 100
-            If File.Exists(record) Then opened = File.ReadAllLines(record)
-            If opened.Length = 2 Then Exit For
-            Threading.Thread.Sleep(100)
-        Next
+        WaitFor(Function() File.Exists(record) AndAlso File.ReadAllLines(record).Length = 2)
+        Dim opened() As String = If(File.Exists(record), File.ReadAllLines(record), {})
         Environment.SetEnvironmentVariable("NOTEPAD_LOG", Nothing)
         Array.Sort(opened)
         Assert.Equal({LogDirectory.Replace("\", "/") & "/Error1.log", LogDirectory.Replace("\", "/") & "/Error2.log"}, opened)

@@ -93,6 +93,16 @@ Public MustInherit Class ProgramTestBase
         End Try
     End Sub
 
+    ''' <summary>Lets watchers, timers and started programs work until done, for at most 20 s.</summary>
+    Protected Shared Function WaitFor(done As Func(Of Boolean)) As Boolean
+        Dim giveUp As Date = Now.AddSeconds(20)
+        Do Until done() Or Now > giveUp
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Loop
+        Return done()
+    End Function
+
     Friend Shared Sub CopyFolder(source As String, target As String)
         For Each f As String In Directory.GetFiles(source, "*", SearchOption.AllDirectories)
             Dim t As String = target & f.Substring(source.Length)

@@ -65,16 +65,6 @@ Public Class StartTests
         watchTranslatorDirectory = Nothing
     End Sub
 
-    ''' <summary>Lets the watchers and the screen's timer work until done, for at most 20 s.</summary>
-    Private Shared Function WaitFor(done As Func(Of Boolean)) As Boolean
-        Dim giveUp As Date = Now.AddSeconds(20)
-        Do Until done() Or Now > giveUp
-            Application.DoEvents()
-            Threading.Thread.Sleep(50)
-        Loop
-        Return done()
-    End Function
-
     <Fact>
     Public Sub Watchers_ImportAFileDroppedIntoIN()
         SystemSettings.GeneralSetting.ImportAutomatically = True
