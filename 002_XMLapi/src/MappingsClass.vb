@@ -429,6 +429,7 @@ NextLine:
             DefaultValue = checkMapping.defaultValue
             OnlyUpdateIfNewRecord = checkMapping.onlyOnCreate
             checkMapping = Nothing
+            getValuesFor_DoesFieldHaveValue = True
         Else
             getValuesFor_DoesFieldHaveValue = False
         End If

@@ -128,11 +128,11 @@ Public Class StatusClass
         TransError &= "Error:<b>" & Text & "</b>" & vbCrLf &
             "At position:" & LastErrorPosition & " " & LastErrorPosition2 & st & vbCrLf & ExtraInfo
         If LastFieldNameProcessed <> "" Then TransError &= "Last field set <b>" & LastFieldNameProcessed & "</b>"
-        ' This changes LastErrorPosition itself, so later log entries carry the appended field
-        ' text as well.
-        If LastFieldNameProcessed <> "" Then LastErrorPosition = LastErrorPosition & " " & LastErrorPosition2 & " Last field set " & LastFieldNameProcessed
-        Tools.logs.LogToFile("Error", Text, LastErrorPosition & " " & LastErrorPosition2, My.Computer.FileSystem.GetName(Filename), ExtraInfo, "", "", "", "", "", "", "", 1024000L, -1)
-        main.LogToStatus("Error:" & Text & " at position:" & LastErrorPosition & " " & LastErrorPosition2, 0)
+        ' The field text is added to this entry's position only; LastErrorPosition is left as is.
+        Dim position As String = LastErrorPosition & " " & LastErrorPosition2
+        If LastFieldNameProcessed <> "" Then position = position & " Last field set " & LastFieldNameProcessed
+        Tools.logs.LogToFile("Error", Text, position, My.Computer.FileSystem.GetName(Filename), ExtraInfo, "", "", "", "", "", "", "", 1024000L, -1)
+        main.LogToStatus("Error:" & Text & " at position:" & position, 0)
         ErrorCount += 1
     End Sub
     Public Sub LogAndRecordWarningMessage(Text As String)

@@ -266,7 +266,7 @@ Public Class transactionAdjObj50Class
             ' "ai" is accepted; the returned label is not used.
             .GetADJType() 'this may corrects the name and case and correctly sets the type if in error
             If .THAdjType = transHeaderObj.transType.NONE Then
-                Status.LogAndRecordErrorMessage("THTransType:Is an Invalid type '" & .THAdjType & "'", "")
+                Status.LogAndRecordErrorMessage("THTransType:Is an Invalid type '" & .THAdjTypeString & "'", "")
                 ' Only an unknown type returns False. Date, project and cost code problems are
                 ' logged but mapping carries on.
                 doHeaderMapping = False
@@ -484,7 +484,7 @@ Public Class transactionAdjObj50Class
                 ' failure is only remembered in hasErrors.
                 If stockAdj.Update Then
                     'if success then catch the transaction reference and incremend date
-                    transRef = line.RowNumber
+                    transRef = transHeader.THRef
                 Else
                     hasErrors = True
                     Dim NegativeStockItemCount As Boolean = False

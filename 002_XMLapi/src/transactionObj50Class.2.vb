@@ -138,7 +138,18 @@ Partial Public Class transactionObj50Class
                 End If
             End If
 
-            ' Must follow the currency read, because the system rate is looked up by THCurrancy.
+            ' Applies the account's currency, or 1 when there is no account code, only if no
+            ' currency was set. The flag is then raised so the fallback is not applied again.
+            If Not ImportTransHeader.THCurrancySet Then
+                If Not ImportTransHeader.Flg_NoAccountCode Then
+                    ImportTransHeader.THCurrancy = ImportTransHeader.AccCurrency
+                Else
+                    ImportTransHeader.THCurrancy = 1
+                End If
+                ImportTransHeader.THCurrancySet = True
+            End If
+            ' Must follow the currency read and its fallback, because the system rate is looked up
+            ' by THCurrancy.
             If SW_UseSystemExhangeRate Then
                 ImportTransHeader.THExchangeRate = acc.currency.GetExchangeRate(ImportTransHeader.THCurrancy)
 
@@ -160,16 +171,6 @@ Partial Public Class transactionObj50Class
                 End If
             End If
 
-            ' Applies the account's currency, or 1 when there is no account code, only if no
-            ' currency was set. The flag is then raised so the fallback is not applied again.
-            If Not ImportTransHeader.THCurrancySet Then
-                If Not ImportTransHeader.Flg_NoAccountCode Then
-                    ImportTransHeader.THCurrancy = ImportTransHeader.AccCurrency
-                Else
-                    ImportTransHeader.THCurrancy = 1
-                End If
-                ImportTransHeader.THCurrancySet = True
-            End If
             ' Carriage is read only for customers, and its detail fields only when the net amount
             ' is non-zero.
             If ImportTransHeader.Flg_GetIsCustomer Then
@@ -211,8 +212,8 @@ Partial Public Class transactionObj50Class
 
                     If DoesFieldValueNeedUpdating("THCarrDepartment", status, False) Then
                         .THCarrDepartment = GetLastValue(False)
-                        If Not acc.vat.validate(.THCarrTaxCode, errorstr) Then
-                            status.LogAndRecordErrorMessage(errorstr & " in THCarrTaxCode ", "")
+                        If Not acc.sundry.department.validate(CStr(.THCarrDepartment), errorstr) Then
+                            status.LogAndRecordErrorMessage(errorstr & " in THCarrDepartment ", "")
                         End If
                     Else
                         ' The carriage department falls back to the account's department.

@@ -306,8 +306,10 @@ Err:
                             End If
                         End If
                     Else
+                        ' Supplier lines without a product take the supplier's default nominal
+                        ' code, as product lines without a purchase nominal code do.
                         If .STOCK_CODE = "" Then
-                            .NOMINAL_CODE = acc.gl.GetControlAccount(SageLine50gl.controlAccountTypes.sdoNtDefaultSales)
+                            .NOMINAL_CODE = ImportTransHeader.AccDefaultNominalCode
                         Else
                             If acc.stock.rec.glPurchase <> "" Then
                                 .NOMINAL_CODE = acc.stock.rec.glPurchase
@@ -455,8 +457,9 @@ Err:
             End If
 
             ' TLTaxManAmount and TLTaxManTotAmount write the same field, so the later tag wins.
-            ' Both set TaxAmountSet, which Import_LineLogic receives as set_TLTaxAmend and uses to
-            ' multiply the amount by quantity.
+            ' TLTaxManAmount is a unit amount: it sets TaxAmountSet, which Import_LineLogic receives
+            ' as set_TLTaxAmend and uses to multiply the amount by quantity. TLTaxManTotAmount is
+            ' the line's total and clears it.
             If line.DoesFieldValueNeedUpdating("TLTaxManAmount", Status) Then
                 .TAX_AMOUNT = line.GetLastValue()
                 .TAX_FLAG_manual = True
@@ -466,7 +469,7 @@ Err:
             If line.DoesFieldValueNeedUpdating("TLTaxManTotAmount", Status) Then
                 .TAX_AMOUNT = line.GetLastValue()
                 .TAX_FLAG_manual = True
-                TaxAmountSet = True
+                TaxAmountSet = False
             End If
 
             If line.DoesFieldValueNeedUpdating("TLTaxCode", Status) Then
@@ -611,6 +614,7 @@ Err:
 
             ' Net total in form, price * qty
             LineNet = NetAfterDiscounts
+            line.NetBeforeDiscount = LineNet
 
             ' this maybe needed to calculate back to a single unit amount
             line.TAX_AMOUNT = Tax

@@ -82,7 +82,8 @@ Public Class ImportTests
     Public Sub SalesAndPurchaseInvoicesAndCreditsArePosted()
         Assert.True(Import("inv.xml",
             Trans("SI", "ABC001", "<THTransDate>2025-11-01</THTransDate><THCustRef>INV-77</THCustRef>" & Line("PROD001", "<TLQty>3</TLQty><TLDiscValue>1</TLDiscValue>") &
-                Line(, "<TLDesc>Service</TLDesc><TLUnitPrice>50</TLUnitPrice><TLNomCode>4000</TLNomCode><TLTaxCode>0</TLTaxCode>")) &
+                Line(, "<TLDesc>Service</TLDesc><TLUnitPrice>50</TLUnitPrice><TLNomCode>4000</TLNomCode><TLTaxCode>0</TLTaxCode>") &
+                Line(, "<TLDesc>Fee</TLDesc><TLQty>2</TLQty><TLUnitPrice>10</TLUnitPrice><TLTaxManTotAmount>3</TLTaxManTotAmount>")) &
             Trans("SC", "ABC001", Line("PROD001")) &
             Trans("PI", "SUP001", "<THCustRef>S-1</THCustRef>" & Line(, "<TLDesc>Stuff</TLDesc><TLQty>2</TLQty><TLUnitPrice>20</TLUnitPrice>")) &
             Trans("PC", "SUP001", Line(, "<TLDesc>Back</TLDesc><TLUnitPrice>5</TLUnitPrice>"))))
@@ -90,9 +91,20 @@ Public Class ImportTests
         Rec("InvoiceRecord", "INVOICE_NUMBER:i=2", "INVOICE_TYPE_CODE:i=2")
         Rec("InvoiceItem", "QTY_ORDER:n=3", "STOCK_CODE=PROD001", "UNIT_PRICE:n=10", "NET_AMOUNT:n=27", "TAX_AMOUNT:n=5.4", "TAX_CODE:i=1", "DISCOUNT_AMOUNT:n=3", "SERVICE_FLAG:i=0")
         Rec("InvoiceItem", "DESCRIPTION=Service", "UNIT_PRICE:n=50", "NET_AMOUNT:n=50", "TAX_AMOUNT:n=0", "TAX_CODE:i=0", "SERVICE_FLAG:i=1")
+        Rec("InvoiceItem", "DESCRIPTION=Fee", "NET_AMOUNT:n=20", "TAX_AMOUNT:n=3")
+        Rec("SplitData", "DETAILS=Stuff", "NOMINAL_CODE=5000")
         Rec("HeaderData", "INV_REF=S-1", "TYPE:i=6", "ACCOUNT_REF=SUP001", "Net_Amount:n=40", "Tax_Amount:n=8")
         Rec("HeaderData", "TYPE:i=7", "Net_Amount:n=5", "Tax_Amount:n=1")
         Rec("PurchaseRecord", "ACCOUNT_REF=SUP001", "BALANCE:n=42")
+    End Sub
+
+    <Fact>
+    Public Sub SystemExchangeRateIsTheAccountCurrencys()
+        Rules("SW_UseSystemExhangeRate=1")
+        File.AppendAllText(DataFolder & "\DEMO\CurrencyData.txt", "2" & vbTab & "Name=Euro" & vbTab & "CODE=EUR" & vbTab & "EXCHANGE_RATE:n=1.25" & vbLf)
+        File.AppendAllText(DataFolder & "\DEMO\SalesRecord.txt", "2" & vbTab & "ACCOUNT_REF=EUR001" & vbTab & "NAME=Euro Ltd" & vbTab & "CURRENCY:i=1" & vbTab & "DEF_NOM_CODE=4000" & vbLf)
+        Assert.True(Import("eur.xml", Trans("SI", "EUR001", Line(, "<TLDesc>A</TLDesc><TLUnitPrice>10</TLUnitPrice>"))))
+        Rec("InvoiceRecord", "ACCOUNT_REF=EUR001", "CURRENCY:i=1", "FOREIGN_RATE:n=1.25")
     End Sub
 
     <Fact>
