@@ -90,7 +90,7 @@ Public Class Sage200Import_TransReciptsMatcher
                     ti.AcCodeAndNAme = custName
                     ti.AcCode = custRef
 
-                    ti.DocumentGrossValue = GrossDocValue
+                    ti.DocumentGrossValue = item.DocumentGrossValue
 
                     ti.CurrencyCode = curCode
                     ti.CurrencyID = curID

@@ -44,6 +44,7 @@ Partial Public Class SageLine200AssemerblyPaths
                 ' a missing value below.
                 installedPath = TryCast(result, String)
             End If
+            accountingKey.Close()
         End If
         LogToDocs_AddinExpress("pointToAssembly: " + installedPath + " - from registery Software\Sage\MMS\ClientInstallLocation")
 
@@ -144,6 +145,7 @@ Partial Public Class SageLine200AssemerblyPaths
             If result IsNot Nothing Then
                 installedPath = TryCast(result, String)
             End If
+            accountingKey.Close()
         End If
 
         If Not String.IsNullOrEmpty(installedPath) Then

@@ -190,9 +190,9 @@ Public Class SageLine200projectExpensePostLine
                     Dim Projectview As Sage.Accounting.ProjectCosting.Views.PCProjectStatusView = ProjectStatusViews.First
                     If Not IsNothing(Projectview) Then
                         If Projectview.Code = PePhaseFilter Then
-                            ' With a phase, the ID kept is the parent phase's item ID (ParentID),
-                            ' not the cost item's own ID as in the branch without a phase.
-                            ProjectItem = Projectview.PCProjectItemID
+                            ' The phase only checks the parent; the ID kept is the cost item's own
+                            ' ID, as in the branch without a phase.
+                            ProjectItem = ProjItemObj.PCProjectCostItem.PCProjectItemID
                             matchFound = True
                             Exit For
                         End If
@@ -255,7 +255,7 @@ Public Class SageLine200projectExpensePostLine
         ExpenseDetsObj.Reference = PeNarative
         ExpenseDetsObj.GrossAmount = LineTot
         ExpenseDetsObj.TaxAmount = PeCostTax
-        ExpenseDetsObj.NetAmount = PeCost - PeCostTax
+        ExpenseDetsObj.NetAmount = LineTot - PeCostTax
         ExpenseDetsObj.Reference = PeReference
         ExpenseDetsObj.Notes = PeNotes
 

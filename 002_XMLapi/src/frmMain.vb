@@ -156,7 +156,7 @@ Partial Public Class frmMain
     End Sub
     ''' <summary>
     ''' Starts the program, called once from Timer2. Every step must succeed before the flag at the
-    ''' end is cleared, because any exception is swallowed and leaves the queue unprocessed.
+    ''' end is cleared, because any exception is logged and leaves the queue unprocessed.
     ''' </summary>
     Sub initialise()
 
@@ -286,6 +286,7 @@ Partial Public Class frmMain
             dontProcesAnythingCauseNotStarted = False
 
         Catch ex As Exception
+            Status.LogAndRecordErrorMessage("Startup did not complete, so nothing will be imported or exported until the program is started again: " & ex.Message)
         End Try
     End Sub
 

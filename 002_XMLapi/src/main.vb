@@ -378,7 +378,7 @@ Module main
             Status.LogAndRecordActivityMessage("System Initialised " + Globals.ApplicationVersion)
 
         Catch ex As Exception
-
+            Status.LogAndRecordErrorMessage("Folder monitoring could not start: " + ex.Message)
         End Try
     End Sub
 

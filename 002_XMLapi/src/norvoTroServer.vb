@@ -36,7 +36,7 @@ Public Class norvoTroServer
         Body = Replace(Body, "?", " ")
         Dim Url As String, Response As String
         Url = "http://www.licensing-server.example/ZServerSendMail.aspx"
-        Url = Url & "?parm=" & Left(CompanyName, 50) & "|" & LicenseNo & "|" & Application.ProductVersion & "|" & MailType & "|" & ToAddr & "|" & ProgramName & "|" & Subject & "|" & My.Computer.Name & "|" & Body
+        Url = Url & "?parm=" & Uri.EscapeDataString(Left(CompanyName, 50) & "|" & LicenseNo & "|" & Application.ProductVersion & "|" & MailType & "|" & ToAddr & "|" & ProgramName & "|" & Subject & "|" & My.Computer.Name & "|" & Body)
 
 
         Response = GetURL(Left(Url, 2048))

@@ -12,14 +12,15 @@ Public Class zSettings
 
         End Sub
         ''' <summary>
-        ''' Sets the login fields to fixed values with SQL Server login turned on, and always
-        ''' returns True.
+        ''' Sets the login fields to fixed values with SQL Server login turned on, once, before the
+        ''' first get or set, and always returns True.
         ''' </summary>
         Public Function load()
             load = True
             MSSQLuserName = "sa"
             MSSQLpassword = "<MSSQL_PASSWORD>"
             MSSQLuse = True
+            readIn = True
 
             Exit Function
 
