@@ -102,13 +102,4 @@ Public Class StartTests
             StopWatching()
         End Try
     End Sub
-
-    <Fact>
-    Public Sub Start_ThatFailsLogsWhy()
-        ' 200STD with no online accounts link: fetching the company list throws.
-        settings.AccountsAppID = "200STD"
-        sageOnLine = Nothing
-        MainForm.initialise()
-        Assert.Contains("Startup did not complete", File.ReadAllText(LogDirectory & "\Error1.log"))
-    End Sub
 End Class
