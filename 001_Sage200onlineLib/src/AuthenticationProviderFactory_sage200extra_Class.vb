@@ -9,7 +9,7 @@ Friend Class AuthenticationProviderFactory_sage200extra_Class
     ''' </summary>
     Public Sub New()
         _provider = New AuthenticationProvider
-        _provider.ClientID = vbTab & "YOUR_CLIENT_ID"
+        _provider.ClientID = "YOUR_CLIENT_ID"
         _provider.Scope = "YOUR_SCOPE"
         _provider.IsSilent = False
     End Sub

@@ -321,8 +321,7 @@ Public Class SageLine200Customer
               If andReturnCommaName Then
                 ' The name comes from a full record lookup, which also replaces rec and moves the
                 ' child collections to this account.
-                getRecByCode(SearchForTyedSoFar)
-                SearchForTyedSoFar = SearchForTyedSoFar & ", " & rec.name
+                If getRecByCode(SearchForTyedSoFar) Then SearchForTyedSoFar = SearchForTyedSoFar & ", " & rec.name
 
               End If
 

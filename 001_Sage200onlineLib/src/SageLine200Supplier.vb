@@ -139,8 +139,7 @@ Public Class SageLine200Supplier
                             If andReturnCommaName Then
                                 ' The list holds only code and name, so the supplier is loaded
                                 ' again by code to get its name, which also replaces rec.
-                                getRecByCode(SearchForTyedSoFar)
-                                SearchForTyedSoFar = SearchForTyedSoFar & ", " & rec.name
+                                If getRecByCode(SearchForTyedSoFar) Then SearchForTyedSoFar = SearchForTyedSoFar & ", " & rec.name
                             End If
                         End If
                     End If

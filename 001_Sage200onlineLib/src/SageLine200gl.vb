@@ -245,12 +245,6 @@ Public Function SearchForTyedSoFarWithFilter(TyedSoFar As String, account_report
 
                     frm.ListViewBox.Items.Add(Li)
                     codeFnd += 1
-                Else
-                    ' In prefix-only mode the scan stops at the first non-match after a hit. A
-                    ' nominal rejected only by its type also ends the scan.
-                    If Not searchForFirstOnly AndAlso codeFnd > 0 Then  'if we are not doing a full name search, then once ONE is found, drop out
-                        Exit For
-                    End If
                 End If
             End If
         Next
@@ -280,11 +274,13 @@ Public Function SearchForTyedSoFarWithFilter(TyedSoFar As String, account_report
             End If
             ' Refresh drops all cached data, including the lookups, so the next pass reloads
             ' and rebuilds the list.
+            frm.Dispose()
             ResetAllCache()
         Else
             Exit While                    'nothing found!
         End If
     End While
+    frm.Dispose()
     frm = Nothing
 End Function
 

@@ -27,7 +27,7 @@ Public Class SageLine200stockLookup
     ''' quantities come back as 0.
     ''' </summary>
     Public Function getStockLevel(ByRef acc As sage200online, Stkcode As String, warehouseCode As String, ByRef qtyInStk As Double, ByRef qtyFree As Double) As Boolean
-        If acc.curDB.stock.rec.code <> Stkcode Then
+        If IsNothing(acc.curDB.stock.rec) OrElse acc.curDB.stock.rec.code <> Stkcode Then
             DataErrorText = "Stock not set before calling getCustomerStockPrice"
             Return False
         End If
@@ -51,12 +51,12 @@ Public Class SageLine200stockLookup
     ''' a row for the customer's price band is found.
     ''' </summary>
     Public Function getCustomerStockPrice(ByRef acc As sage200online, customerCode As String, Stkcode As String, qty As Double, ByRef price As Double) As Boolean
-        If acc.curDB.customer.rec.reference <> customerCode Then
+        If IsNothing(acc.curDB.customer.rec) OrElse acc.curDB.customer.rec.reference <> customerCode Then
             DataErrorText = "Customer not set before calling getCustomerStockPrice"
             Return False
         End If
 
-        If acc.curDB.stock.rec.code <> Stkcode Then
+        If IsNothing(acc.curDB.stock.rec) OrElse acc.curDB.stock.rec.code <> Stkcode Then
             DataErrorText = "Stock not set before calling getCustomerStockPrice"
             Return False
         End If

@@ -37,7 +37,7 @@ Public Class SageLine200stock_settings
     End Property
 
     ''' <summary>
-    ''' This flag is private here, so ResetAllCache leaves loaded settings in place.
+    ''' Cleared by ResetAllCache, so the next property read fetches the settings again.
     ''' </summary>
     Private alreadyRead As Boolean = False
 
@@ -48,6 +48,7 @@ Public Class SageLine200stock_settings
 
     Public Overrides Sub ResetAllCache()
         MyBase.ResetAllCache()
+        alreadyRead = False
     End Sub
 
     Private Function LoadRecsIfNeedBe() As Long

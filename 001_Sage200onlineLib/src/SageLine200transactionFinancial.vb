@@ -49,9 +49,9 @@ Public Class SageLine200transactionFinancial
             json.addAppendLine(",""allocation_lines"":[")
             ' The two lines carry opposite signs so they net to zero. For Amount 100 the invoice
             ' line gets 100 and the receipt line gets -100.
-            json.addAppendLine("{""posted_tran_id"":" & SI_ID & ",""value_to_allocate"":" & Amount & "},")
+            json.addAppendLine("{""posted_tran_id"":" & SI_ID & ",""value_to_allocate"":" & Amount.ToString(Globalization.CultureInfo.InvariantCulture) & "},")
             ' The closing bracket ends the allocation_lines array that was opened two lines above.
-            json.addAppendLine("{""posted_tran_id"":" & SR_ID & ",""value_to_allocate"":" & -Amount & "}]")
+            json.addAppendLine("{""posted_tran_id"":" & SR_ID & ",""value_to_allocate"":" & (-Amount).ToString(Globalization.CultureInfo.InvariantCulture) & "}]")
 
 
             ' to allocate by urn we first need to convert them into Id and then post the allocation

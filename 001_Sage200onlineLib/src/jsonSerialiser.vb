@@ -28,8 +28,8 @@ Public Class jsonSerialiser
     End Sub
 
     Public Sub add(name As String, v As Double)
-        ' Always four decimals, e.g. 3.5 becomes 3.5000.
-        jsonRec.AppendLine(doStart() & """" & name & """:" & Format(v, "#0.0000"))
+        ' Always four decimals with a point whatever the culture, e.g. 3.5 becomes 3.5000.
+        jsonRec.AppendLine(doStart() & """" & name & """:" & v.ToString("#0.0000", Globalization.CultureInfo.InvariantCulture))
     End Sub
     Public Sub add(name As String, v As Date)
         jsonRec.AppendLine(doStart() & """" & name & """:" & JsonConvert.SerializeObject(v))
@@ -39,7 +39,8 @@ Public Class jsonSerialiser
         jsonRec.AppendLine(doStart() & """" & name & """:" & v & "")
     End Sub
     Public Sub add(name As String, v As String)
-        jsonRec.AppendLine(doStart() & """" & name & """:""" & v & """")
+        ' Quoted and escaped, so quotes, backslashes and line breaks in v stay inside the value.
+        jsonRec.AppendLine(doStart() & """" & name & """:" & JsonConvert.ToString(v))
     End Sub
     Public Sub add(name As String, v As Boolean)
         If v Then

@@ -216,12 +216,6 @@ Public Class Sage200CommonEntity
 
                         fNewList.ListViewBox.Items.Add(NewLVitem)
                         countFound += 1
-                    Else
-                        ' Without a name search, matching codes are taken to sit together in the
-                        ' dictionary's order, so the scan stops at the first miss after a hit.
-                        If Not DoNameSearch Then
-                            If countFound > 0 Then Exit For
-                        End If
                     End If
 
                 End If
@@ -340,9 +334,9 @@ Public Class Sage200CommonEntity
             ' The cache folder is created as a side effect of this check.
             If Not My.Computer.FileSystem.DirectoryExists(cacheFolder) Then My.Computer.FileSystem.CreateDirectory(cacheFolder)
             If My.Computer.FileSystem.FileExists(cacheFilename) Then
-                fileModified = My.Computer.FileSystem.GetFileInfo(cacheFilename).LastAccessTime
+                fileModified = My.Computer.FileSystem.GetFileInfo(cacheFilename).LastWriteTime
             End If
-            ' Age is in whole minutes from the last access time; younger than cacheInxMins means
+            ' Age is in whole minutes from the last write time; younger than cacheInxMins means
             ' read from the file.
             If DateAndTime.DateDiff(DateInterval.Minute, fileModified, Now) < cacheInxMins Then Return True
         Catch ex As Exception

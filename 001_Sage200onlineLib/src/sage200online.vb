@@ -151,6 +151,7 @@ Public Class sage200online
         ' Re-reads the site list each time, which also regenerates every OLE code.
         If Not GetCompanyList(True) Then
             DataErrorText = "Could not get company list, did you log in?"
+            ChangeOrOpenCompany = False
             Exit Function
         End If
         For Each C As sage200Company In sage200companyList

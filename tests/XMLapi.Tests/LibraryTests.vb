@@ -65,6 +65,13 @@ Public Class LibraryTests
     End Sub
 
     <Fact>
+    Public Sub Companies_OpenFailsWhenTheSiteListCannotBeRead()
+        File.Delete(Path.Combine(DataFolder, "sites.json"))
+        Assert.False(acc.ChangeOrOpenCompany("BRIG01", False))
+        Assert.StartsWith("Could not get company list", acc.getLastErrorMessage())
+    End Sub
+
+    <Fact>
     Public Sub Companies_CloseDropsOpenedCompanies()
         Dim opened = acc.curDB
         acc.CloseDatabaseALL()
@@ -129,6 +136,34 @@ Public Class LibraryTests
     End Sub
 
     <Fact>
+    Public Sub ListLookups_CacheFileExpiresByWriteTime_CodeSearchListsEveryMatch()
+        Dim countries As String = Path.Combine(DataFolder, "site1", "1", "country_codes.json")
+        With acc.curDB.lookup.country_codes
+            Assert.Equal("France", .getNameByCode("FR"))
+            ' The cache file was written two hours ago (the fixture keeps it 60 minutes) and read just now.
+            Dim cache As String = Path.Combine(CacheFolder, "ACME01_v1_country_codes.json")
+            File.SetLastWriteTime(cache, Now.AddHours(-2))
+            File.SetLastAccessTime(cache, Now)
+            File.WriteAllText(countries, "[{""id"":1,""code"":""GB"",""name"":""United Kingdom""},{""id"":2,""code"":""FR"",""name"":""French Republic""},{""id"":3,""code"":""GR"",""name"":""Greece""}]")
+            .ResetAllCache()
+            Assert.Equal("French Republic", .getNameByCode("FR"))
+            ' GB and GR both start with G but are not next to each other: the list shows both.
+            .Search_AllowNameSearch = False
+            Dim pick As EventHandler = Sub()
+                                           Dim frm = Application.OpenForms.OfType(Of frmDisplayList3Col).FirstOrDefault(Function(f) f.Visible)
+                                           If frm Is Nothing Then Return
+                                           Dim list = frm.Controls.OfType(Of ListView).First
+                                           list.Items(list.Items.Count - 1).Selected = True
+                                           frm.Selected()
+                                       End Sub
+            AddHandler Application.Idle, pick
+            Dim found As String = .SearchForTyedSoFar("G", True)
+            RemoveHandler Application.Idle, pick
+            Assert.Equal("GR, Greece", found)
+        End With
+    End Sub
+
+    <Fact>
     Public Sub Department_SavePostsNewThenPutsChange()
         Dim dept = acc.curDB.gl.lookup.department
         Assert.Equal("Sales", dept.getNameByCode("SAL"))
@@ -159,6 +194,12 @@ Public Class LibraryTests
     Public Sub StockLevelAndCustomerPrice()
         Dim inStock, free, price As Double
         With acc.curDB
+            ' Before any customer or product is looked up.
+            Assert.False(.stock.lookup.getCustomerStockPrice(acc, "ABC001", "WID001", 1, price))
+            Assert.False(.stock.lookup.getStockLevel(acc, "WID001", "Main", inStock, free))
+            Assert.True(.customer.getRecByCode("ABC001"))
+            Assert.False(.stock.lookup.getCustomerStockPrice(acc, "ABC001", "WID001", 1, price))
+            Assert.Equal("Stock not set before calling getCustomerStockPrice", acc.getLastErrorMessage())
             Assert.True(.stock.getRecByCode("WID001"))
             Assert.True(.stock.lookup.getStockLevel(acc, "WID001", "Main", inStock, free))
             Assert.Equal({50.0, 38.0}, {inStock, free})
@@ -168,6 +209,18 @@ Public Class LibraryTests
             Assert.True(.customer.getRecByCode("BAK001"))
             Assert.True(.stock.lookup.getCustomerStockPrice(acc, "BAK001", "WID001", 1, price))
             Assert.Equal(12.0, price)
+        End With
+    End Sub
+
+    <Fact>
+    Public Sub StockSettings_ReadAgainAfterReset()
+        Dim f As String = Path.Combine(DataFolder, "site1", "1", "stock_settings.json")
+        File.WriteAllText(f, "[{""id"":1,""use_multiple_locations"":false}]")
+        With acc.curDB.stock.stock_settings
+            Assert.False(.use_multiple_locations)
+            File.WriteAllText(f, "[{""id"":1,""use_multiple_locations"":true}]")
+            .ResetAllCache()
+            Assert.True(.use_multiple_locations)
         End With
     End Sub
 
@@ -207,6 +260,7 @@ Public Class LibraryTests
         Dim doc = Stored("purchase_invoices")(0)
         Assert.Equal("PI" & doc.Value(Of Long)("urn"), urn)
         Assert.Equal({"1", "P-77", "5000"}, {doc.Value(Of String)("supplier_id"), doc.Value(Of String)("reference"), doc("nominal_analysis_items")(0).Value(Of String)("code")})
+        Assert.Equal(Today.AddDays(settings.paydays), doc.Value(Of Date)("due_date"))
         Assert.True(posting.postPI_PC(acc, "PC", New Fin.HeaderPurchseInvoice With {.supplier_id = 1, .reference = "PC-1"}, urn, settings), urn)
         Assert.Equal("PC-1", Stored("purchase_credit_notes")(0).Value(Of String)("reference"))
         Assert.Equal("PC" & posting.lastURNposted, urn)
@@ -239,6 +293,28 @@ Public Class LibraryTests
         Dim lines = alloc("allocation_lines")
         Assert.Equal({1.0, 120.0, 2.0, -120.0}, {lines(0).Value(Of Double)("posted_tran_id"), lines(0).Value(Of Double)("value_to_allocate"),
                                                  lines(1).Value(Of Double)("posted_tran_id"), lines(1).Value(Of Double)("value_to_allocate")})
+    End Sub
+
+    <Fact>
+    Public Sub PostAndAllocate_TextEscapedAndPointDecimalsUnderCommaCulture()
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Assert.True(acc.curDB.customer.getRecByCode("ABC001"))
+            Dim inv = SalesInvoice(1)
+            inv.reference = "Job ""7"" C:\in" & vbCrLf & "part 2"
+            inv.document_tax_value = 20.5
+            Assert.True(posting.postSI_SC(acc, "SI", inv, ""), acc.getLastErrorMessage())
+            Dim si = Stored("sales_invoices")(0)
+            Assert.Equal(inv.reference, si.Value(Of String)("reference"))
+            Assert.Equal(20.5, si.Value(Of Double)("document_tax_value"))
+            Dim invoiceUrn As Long = posting.lastURNposted
+            Assert.True(posting.postSR_SA(acc, "SR", Receipt(60.5), ""))
+            Assert.True(posting.allocatebyURN(acc, #3/10/2024#, invoiceUrn, posting.lastURNposted, 60.5) IsNot Nothing, acc.getLastErrorMessage())
+            Assert.Equal(-60.5, Stored("sales_allocations")(0)("allocation_lines")(1).Value(Of Double)("value_to_allocate"))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 
     <Fact>
