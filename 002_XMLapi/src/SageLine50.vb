@@ -840,6 +840,8 @@ Partial Public Class SageLine50
       Dim LastWasE As Boolean = False
       Dim LastWasMalFormed As Boolean = False
       tools.file.ReadFileToText(accessFile, fileData)
+      ' The queue file holds the users now logged in, each name after a NUL.
+      tools.file.ReadFileToText(QueueFile, InUsersStr)
       count = Len(fileData)
       For start = 1 To count
         Dim chr1 As String = Strings.Mid(fileData, start, 1)

@@ -233,6 +233,7 @@ Public Class SageLine50county
                 If andReturnCommaName Then SearchForTyedSoFar &= ", " & GetName(SearchForTyedSoFar)
             End If
         End If
+        f.Dispose()
         f = Nothing
     End Function
 End Class

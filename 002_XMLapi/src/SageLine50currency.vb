@@ -265,8 +265,6 @@ Again:
                 itmX.SubItems.Add(nme)
                 f.ListViewBox.Items.Add(itmX)
                 curCode += 1
-            Else
-                If curCode > 0 Then Exit For
             End If
         Next kvp
         ' A single match is returned without showing the dialog; no match or a cancelled dialog

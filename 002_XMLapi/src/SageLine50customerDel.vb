@@ -6,11 +6,10 @@ Public Class SageLine50customerDel
     Public rec As SageDataObject280.SalesDeliveryRecord
     Public nextID As Integer = 0
     Public Function getRecordByKey(ByVal Key As String) As Boolean
-        ' "ABC_3" opens address 3 of ABC. A key without "_" only computes nextID and returns
-        ' False.
+        ' "ABC_3" opens address 3 of ABC. A key without "_" computes nextID and returns whether
+        ' the account has any address.
         If Key.Contains("_") = False Then
-            getNextRecord(Key)
-            Return False
+            Return getNextRecord(Key)
         Else
             Dim d() As String = Key.Split({"_"}, StringSplitOptions.None)
             Return (getRecord(d(0), d(1)))
@@ -65,9 +64,10 @@ Public Class SageLine50customerDel
         End If
     End Function
     Public Function getNextRecord_ADDRESS_REF(ByVal ACCOUNT_REF) As Long
-        Call getRecord(ACCOUNT_REF, -1)
+        ' nextID is already one past the account's last address, or 0 when it has none.
+        Call getNextRecord(ACCOUNT_REF)
         rec = Nothing
-        Return (nextID + 1)
+        Return (Math.Max(nextID, 1))
     End Function
     Public Sub DisposeOfRecord()
         rec = Nothing

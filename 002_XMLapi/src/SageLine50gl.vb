@@ -69,7 +69,7 @@ Public Class SageLine50gl
                     csv.appendLineData("Normal")
                 Case NominalType.sdoTypeBank
                     csv.appendLineData("Bank")
-                Case 3
+                Case NominalType.sdoTypeControl
                     csv.appendLineData("Control")
                 Case Else
                     csv.appendLineData("Unkown")

@@ -426,8 +426,8 @@ Public Class SageLine50job
         Public Overrides Sub LoadRecsIfNeedBe()
             If listRead Then Return
 
-            Dim itms As Object = ows.CreateProjectResource
-            Dim ooItem As Object = ows.CreateProjectResources
+            Dim itms As Object = ows.CreateProjectCostType
+            Dim ooItem As Object = ows.CreateProjectCostTypes
             Dim acDesc As String = ""
             Dim i As Long = 1
             Dim acRef As String = ""
@@ -529,12 +529,6 @@ Again:
                 If FoundCount = 0 Then iii.Selected = True
                 iList.ListViewBox.Items.Add(iii)
                 FoundCount = FoundCount + 1
-            Else
-                ' Stops at the first miss after a run of hits, so only the first unbroken block of
-                ' matches, in load order, is listed. Matches further on are never shown.
-                If FoundCount > 0 Then
-                    Exit For
-                End If
             End If
 
         Next

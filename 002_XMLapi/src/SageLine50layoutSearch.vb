@@ -87,9 +87,8 @@ Public Class SageLine50layoutSearch
                 ' 0.
                 .reportType = Val(reportType)
             End With
-            ' Records are keyed by layout Name. A second file with the same Name makes
-            ' Dictionary.Add throw and stops the load.
-            recList.Add(Name, recy)
+            ' Records are keyed by layout Name. Of files sharing a Name, the first found is kept.
+            If Not recList.ContainsKey(Name) Then recList.Add(Name, recy)
         Next
     End Sub
 

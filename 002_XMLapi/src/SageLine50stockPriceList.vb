@@ -235,13 +235,6 @@ Public Class SageLine50stockPriceList
 
 
                 countFoundItems = countFoundItems + 1
-            Else
-                ' After the first match, the first entry that does not match ends the search. Only
-                ' the first unbroken run of matches, in enumeration order, is shown.
-                If countFoundItems > 0 Then
-                    'finished with it
-                    Exit For
-                End If
             End If
 
         Next
@@ -255,12 +248,11 @@ Public Class SageLine50stockPriceList
             d.Text = WindowTitle
 
             Dim dr As DialogResult = d.ShowDialog()
-            ' If the dialog is cancelled the result stays "". Without andReturnCommaName, the
-            ' dialog's code is returned as given.
+            ' If the dialog is cancelled the result stays "". The list shows the cache key, so
+            ' its type letter is removed from the chosen code.
             If d.retOk = True Then
-                SearchForTyedSoFar = d.ret_Code
+                SearchForTyedSoFar = stripTypeFromStart(d.ret_Code)
                 If andReturnCommaName Then
-                    SearchForTyedSoFar = stripTypeFromStart(SearchForTyedSoFar)
                     SearchForTyedSoFar = SearchForTyedSoFar & ", " & GetName(SearchForTyedSoFar, filter)
                 End If
             End If

@@ -4,7 +4,7 @@ Public Class SageLine50supplierDel
 
     Public Function getRecordByKey(Key As String) As Boolean
         If Key.Contains("_") = False Then
-            Call getNextRecord(Key)
+            Return getNextRecord(Key)
         Else
             ' "ABC_2" splits into account "ABC" and address 2.
             Dim d() As String = Key.Split(New String() {"_"}, StringSplitOptions.None)
@@ -63,9 +63,10 @@ Public Class SageLine50supplierDel
     End Function
 
     Public Function getNextRecord_ADDRESS_REF(ByVal ACCOUNT_REF) As Long
-        Call getRecord(ACCOUNT_REF, -1)
+        ' nextID is already one past the account's last address, or 0 when it has none.
+        Call getNextRecord(ACCOUNT_REF)
         rec = Nothing
-        Return nextID + 1
+        Return Math.Max(nextID, 1)
     End Function
 
     Public Sub DisposeOfRecord()

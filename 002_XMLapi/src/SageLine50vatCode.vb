@@ -238,11 +238,6 @@ Public Class SageLine50vatCode
                     End If
                     frm.ListViewBox.Items.Add(litem)
                     cnt_possible = cnt_possible + 1
-                Else
-                    ' if we've found it and list option is found, stop looking
-                    If cnt_possible > 0 Then
-                        Exit For
-                    End If
                 End If
             Next
 

@@ -349,10 +349,6 @@ Public Class SageLine50_CommonSearch
             AddLineDatanewListItem.SubItems.Add(lextra)
             AddLineDatadisplayListForm.ListViewBox.Items.Add(AddLineDatanewListItem)
             lp = lp + 1
-          Else
-            ' Once a match is found, the first non-match ends the search. Only the first unbroken
-            ' run of matches in recList order is listed.
-            If lp > 0 Then Exit For 'no more coming so stop search - this is quicker
           End If
         Next
         'end of finding type jobs plus fall back clauses

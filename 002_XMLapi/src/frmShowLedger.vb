@@ -33,9 +33,8 @@ Public Class frmShowLedger
         Else
             oHeaderData = oPurRecord.Link
         End If
-        oHeaderData.MoveFirst()
-        ' The body runs before MoveNext is tested, so the first record is handled whatever
-        ' MoveFirst returned.
+        ' An account with no transactions has no first record, so nothing is listed.
+        If Not oHeaderData.MoveFirst() Then Exit Sub
         Do
             Dim headersListViewItem As New ListViewItem
             oSplitData = oHeaderData.Link

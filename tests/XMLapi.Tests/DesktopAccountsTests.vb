@@ -51,6 +51,14 @@ Public Class DesktopAccountsTests
     End Sub
 
     <Fact>
+    Public Sub LogIn_UsersInTheQueueFileAreMarkedLoggedIn()
+        Dim rec = Function(u As String) u.PadRight(32) & Chr(0) & StrDup(15, Chr(1))
+        File.WriteAllText(DataFolder & "\DEMO\ACCESS.DTA", rec("MANAGER") & rec("CLERK"))
+        File.WriteAllText(DataFolder & "\DEMO\QUEUE.DTA", Chr(0) & "MANAGER" & Chr(0))
+        Assert.Equal("MANAGER -- Logged In|CLERK|", acc.getUserAndLoggedInList(DataFolder & "\DEMO"))
+    End Sub
+
+    <Fact>
     Public Sub OpenClose_OpensByCodeAndClosesWhenIdleOrAsked()
         Assert.Equal("Demo Company Ltd", OpenCloseSDKTimer.OpenToolkit("DEMO01, Demo Company Ltd", "", ""))
         Assert.Equal("DEMO01", acc.sysSettings.CompCode)
@@ -89,6 +97,11 @@ Public Class DesktopAccountsTests
     <Fact>
     Public Sub Ledger_ShowsACustomersAndASuppliersTransactionsAndAgedDebt()
         OpenCloseSDKTimer.OpenToolkit("DEMO01", "", "")
+        Using frm As New frmShowLedger(acc.oWS) With {.AccCode = "ABC001", .IsCustomer = True}
+            frm.Show()
+            frm.QueryData()
+            Assert.Equal(0, frm.headersListView.Items.Count)
+        End Using
         Post(1, "ABC001", "4000", 100, 20)
         Post(6, "SUP001", "5000", 50, 10)
         Dim shown As New List(Of String)
@@ -102,6 +115,57 @@ Public Class DesktopAccountsTests
         Next
         Assert.Equal({"ABC Trading Ltd Bal:120.00 Av:880.00|SI|REF1|120.00|4000|Current: 120.00   30 days: 0.00   60 days: 0.00   90 days: 0.00   120+ days: 0.00   Total: 120.00",
                       "Supplies Ltd Bal:60.00 Av:940.00|PI|REF6|60.00|5000|"}, shown)
+    End Sub
+
+    ''' <summary>Writes a table of the demo company, one row a record, its fields separated by "|".</summary>
+    Private Sub WriteTable(name As String, ParamArray rows As String())
+        File.WriteAllLines(DataFolder & "\DEMO\" & name & ".txt", rows.Select(Function(r, i) (i + 1) & vbTab & r.Replace("|", vbTab)))
+    End Sub
+
+    ''' <summary>Runs a lookup; a list it shows is answered with its last row. Gives the listed codes and the result.</summary>
+    Private Shared Function Lookup(search As Func(Of String)) As String
+        Dim listed As String = "", ret As String = ""
+        WithDialog(Of frmDisplayList2Col)(Sub(f)
+                                              listed = String.Join(",", f.ListViewBox.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+                                              f.ListViewBox.Items(f.ListViewBox.Items.Count - 1).Selected = True
+                                              f.Button1.PerformClick()
+                                          End Sub, Sub() ret = search())
+        Return listed & "=" & ret
+    End Function
+
+    <Fact>
+    Public Sub Lookups_ListEveryMatchNotOnlyTheFirstRunOfThem()
+        OpenCloseSDKTimer.OpenToolkit("DEMO01", "", "")
+        WriteTable("CurrencyData", "Name=Pound Sterling", "Name=US Dollar", "Name=Euro", "Name=Hong Kong Dollar")
+        WriteTable("PriceListRecord", "REFERENCE=RETAIL|NAME=Retail|TYPE:i=80", "REFERENCE=SUP001|NAME=Bought|TYPE:i=85", "REFERENCE=TRADE|NAME=Trade|TYPE:i=80")
+        WriteTable("Project", "Reference=A1|Name=First", "Reference=B1|Name=Second", "Reference=A2|Name=Third")
+        WriteTable("ProjectCostType", "REFERENCE=LAB|NAME=Labour", "REFERENCE=MAT|NAME=Materials", "REFERENCE=LAB2|NAME=Labour hire")
+        WriteTable("ProjectResource", "REFERENCE=R1|NAME=Resource")
+        Assert.Equal({"2,4=4", "0,1,5=5", "PRETAIL,PTRADE=TRADE", "A1,A2=A2", "LAB,LAB2=LAB2"},
+                     {Lookup(Function() acc.currency.SearchForTyedSoFar(False, "dollar", "")),
+                      Lookup(Function() acc.vat.SearchForTyedSoFar(False, "rate", "")),
+                      Lookup(Function() acc.stock.priceList.SearchForTyedSoFar(False, "$", "", False, SageLine50stockPriceList.priceListType.priceList)),
+                      Lookup(Function() acc.job.SearchForTyedSoFar(False, "a", "")),
+                      Lookup(Function() acc.job.costtype.SearchForTyedSoFar(False, "lab", ""))})
+    End Sub
+
+    <Fact>
+    Public Sub DeliveryAddresses_NextNumberFollowsTheAccountsLastAddress()
+        OpenCloseSDKTimer.OpenToolkit("DEMO01", "", "")
+        For Each t In {"SalesDeliveryRecord", "PurchaseDeliveryRecord"}
+            WriteTable(t, "REFERENCE=ABC001  0001|ACCOUNT_REF=ABC001|ADDRESS_REF:i=1", "REFERENCE=ABC001  0002|ACCOUNT_REF=ABC001|ADDRESS_REF:i=2", "REFERENCE=ABC002  0001|ACCOUNT_REF=ABC002|ADDRESS_REF:i=1")
+        Next
+        Dim c As New SageLine50customerDel, s As New SageLine50supplierDel
+        Assert.Equal({3L, 3L, 1L}, {c.getNextRecord_ADDRESS_REF("ABC001"), s.getNextRecord_ADDRESS_REF("ABC001"), s.getNextRecord_ADDRESS_REF("NEW001")})
+        Assert.True(s.getRecordByKey("ABC001"))
+    End Sub
+
+    <Fact>
+    Public Sub NominalExport_WritesControlAccountsAsControl()
+        OpenCloseSDKTimer.OpenToolkit("DEMO01", "", "")
+        export.settings.exporttables.loadByCode("nominal")
+        Call New exportSage50().exportDataForHourAndCode50(1, "nominal", Root & "\nominal.csv")
+        Assert.Contains("1100,""Debtors Control Account"",""Control""", File.ReadAllText(Root & "\nominal.csv"))
     End Sub
 
     <Fact>
