@@ -157,7 +157,7 @@ Public Class DesktopAccountsTests
         Next
         Dim c As New SageLine50customerDel, s As New SageLine50supplierDel
         Assert.Equal({3L, 3L, 1L}, {c.getNextRecord_ADDRESS_REF("ABC001"), s.getNextRecord_ADDRESS_REF("ABC001"), s.getNextRecord_ADDRESS_REF("NEW001")})
-        Assert.True(s.getRecordByKey("ABC001"))
+        Assert.True(s.getRecordByKey("ABC001") And c.getRecordByKey("ABC001"))
     End Sub
 
     <Fact>
