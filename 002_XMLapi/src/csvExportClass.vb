@@ -64,6 +64,8 @@ Public Class csvExportClass
     End Sub
 
     Sub appendLineData(t As String)
+        ' A quote inside the text is doubled, so the field keeps to its own column.
+        t = Replace(t, """", """""")
         If lineHasData Then line.Append(",""" & t & """") Else line.Append("""" & t & """")
         lineHasData = True
     End Sub
@@ -72,7 +74,7 @@ Public Class csvExportClass
         If IsNothing(t) Then
             If lineHasData Then line.Append(",""""") Else line.Append("""""")
         Else
-            If lineHasData Then line.Append(",""" & t.ToString & """") Else line.Append("""" & t.ToString & """")
+            If lineHasData Then line.Append(",""" & Replace(t.ToString, """", """""") & """") Else line.Append("""" & Replace(t.ToString, """", """""") & """")
         End If
         lineHasData = True
     End Sub
@@ -90,12 +92,13 @@ Public Class csvExportClass
     End Sub
 
     Sub appendLineData(t As Double, NoDP As Long)
-        If lineHasData Then line.Append("," & Format(t, "#0." & Tools.Text.RepeatString("0", NoDP))) Else line.Append(Format(t, "#0." & Tools.Text.RepeatString("0", NoDP)))
+        If lineHasData Then line.Append("," & t.ToString("#0." & Tools.Text.RepeatString("0", NoDP), Globalization.CultureInfo.InvariantCulture)) Else line.Append(t.ToString("#0." & Tools.Text.RepeatString("0", NoDP), Globalization.CultureInfo.InvariantCulture))
         lineHasData = True
     End Sub
 
     Sub appendLineData(t As Double)
-        If lineHasData Then line.Append("," & Format(t, dpFormat)) Else line.Append(Format(t, dpFormat))
+        ' Numbers are unquoted, so they always take a decimal point, whatever the machine's culture.
+        If lineHasData Then line.Append("," & t.ToString(dpFormat, Globalization.CultureInfo.InvariantCulture)) Else line.Append(t.ToString(dpFormat, Globalization.CultureInfo.InvariantCulture))
         lineHasData = True
     End Sub
 
@@ -113,7 +116,8 @@ Public Class csvExportClass
             ' Type IDs not listed here append no field.
             Select Case TypeID
                 Case 2
-                    appendLineData(CDate(t))
+                    ' An unset date can come as "" (a project's), and is written as an empty field.
+                    If IsDate(t) Then appendLineData(CDate(t)) Else appendLineData(t)
                 Case 3, 7
                     appendLineData(CDbl(t))
                 Case 4, 9, 11

@@ -361,8 +361,8 @@ Public Class exportSage50
 
 
     ''' <summary>
-    ''' For projects the criteria get no key and no delete field, so only the relate flags and the
-    ''' criteria grid can exclude a project.
+    ''' For projects the criteria get no key and no delete field, so only the criteria grid can
+    ''' exclude a project; applyProjCriteria reads its field by name.
     ''' </summary>
     Function exportProjectRecordsToCSV(filename As String, columnsArr() As String, oProjects As Object, ByRef params As paramsClass) As Long
         Dim itemCode As String = ""
@@ -379,7 +379,7 @@ Public Class exportSage50
 
         For Each oProj In oProjects
 
-            If applyCriteria(params, oProj, "", "") Then
+            If applyProjCriteria(params, oProj) Then
                 For Each col As String In columnsArr
                     Dim inst As Boolean = False
 
@@ -497,8 +497,8 @@ Public Class exportSage50
 
 
     ''' <summary>
-    ''' Only the "F" filter is handled here. With criteria present but "F" not set, this returns
-    ''' False.
+    ''' Only the "F" filter is handled here. With criteria present but "F" not set, every project
+    ''' passes.
     ''' </summary>
     Function applyProjCriteria(ByRef params As paramsClass, oProject As Object) As Boolean
         If IsNothing(export.settings.exporttables.currentRec.criteria) Then
@@ -527,6 +527,9 @@ Public Class exportSage50
                     End If
 
                 End With
+            Else
+                'no filter turned on
+                Return True
             End If
         End If
 
@@ -551,9 +554,7 @@ Public Class exportSage50
         End If
 
         If Not whateverWeRead Then
-            ' The supplier check applies only when addToSupplierLists is also set on the same
-            ' params.
-            If params.mustRelateToSupplierLists And params.addToSupplierLists Then
+            If params.mustRelateToSupplierLists Then
                 If Not supplierWritten.ContainsKey(ACCOUNT_REF) Then Return False
             End If
         End If
@@ -577,10 +578,11 @@ Public Class exportSage50
     End Function
 
     ''' <summary>
-    ''' Only TYPE 80, 83 and 85 can pass. Any other type, or a key not in the matching set, ends
-    ''' without a Return and yields False.
+    ''' Only TYPE 80, 83 and 85 can pass, and no deleted price. Any other type, or a key not in the
+    ''' matching set, ends without a Return and yields False.
     ''' </summary>
     Function applyCriteriaForPrices(ByRef params As paramsClass, oFields As Object, primaryKeyCode As String, DeleteFieldName As String, discType As Long) As Boolean
+        If DeleteFieldName <> "" AndAlso oFields.Item(DeleteFieldName).value <> 0 Then Return False
         Select Case discType
             Case 80 '"P" price list 
                 If (customerPriceListWritten.ContainsKey(primaryKeyCode)) Then Return True

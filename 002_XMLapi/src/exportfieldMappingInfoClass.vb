@@ -144,8 +144,10 @@ Public Class exportfieldMappingInfoClass
                             Case 1, 3
                                 ConversionListName = Tools.Text.ExtractCode(ConversionListValue, True, ",")
 
-                                ' Only ConID 1 or 3 sets a list name, as "List" plus the raw
-                                ' ConversionList_ text. Other ConID values leave it blank.
+                                ' Only ConID 1 or 3 sets a list name. ExtractCode takes the number
+                                ' and its comma off ConversionList_ ("1,TaxCode"), so the name is
+                                ' "List" plus the list's name ("ListTaxCode"). Other ConID values
+                                ' leave it blank.
                                 .ConversionListName = "List" & ConversionListValue
                             Case 2
                         End Select
@@ -167,7 +169,7 @@ Public Class exportfieldMappingInfoClass
             Exit Function
         End Try
         myconnection.Close()
-
+        ReadInSettingsFromAccessDB = True
 
     End Function
 #End Region

@@ -194,7 +194,8 @@ Public Class frmSettings
 
         Try
 
-            ' For "200STD" and "200EXT" the field changes only when no error message comes back.
+            ' For "200STD" and "200EXT" the field changes only when no error message comes back
+            ' and a company was picked.
             Select Case Globals.settings.AccountsAppID
                 Case "200STD", "200EXT"
 
@@ -208,7 +209,7 @@ Public Class frmSettings
                     Globals.sageOnLine.ShowCompanySelection(selCompanyDir, selCompanyName, selver)
                     If Globals.sageOnLine.getLastErrorMessage <> "" Then
                         MsgBox("Error:" + Globals.sageOnLine.getLastErrorMessage)
-                    Else
+                    ElseIf selCompanyName <> "" Then
                         txtCompany.Text = selCompanyName + ", " + selCompanyDir
                     End If
 
@@ -222,7 +223,8 @@ Public Class frmSettings
                     Dim init As Boolean = False
                     Globals.acc.ShowCompanySelection(selCompanyDir, selCompanyName, selver, init)
                     Me.Show()
-                    txtCompany.Text = selCompanyName + ", " + selCompanyDir
+                    ' A cancelled selection hands back no code and leaves the field as it was.
+                    If selCompanyName <> "" Then txtCompany.Text = selCompanyName + ", " + selCompanyDir
 
                 Case "200"
                     Dim selCompanyDir As String = ""
@@ -232,11 +234,13 @@ Public Class frmSettings
                     Dim init As Boolean = False
                     Globals.acc.ShowCompanySelection(selCompanyDir, selCompanyName, selver, init)
                     Me.Show()
-                    txtCompany.Text = selCompanyName + ", " + selCompanyDir
+                    ' A cancelled selection hands back no code and leaves the field as it was.
+                    If selCompanyName <> "" Then txtCompany.Text = selCompanyName + ", " + selCompanyDir
             End Select
 
         Catch ex As Exception
-
+            MsgBox("Error:" + ex.Message)
+            Me.Show()
         End Try
 
     End Sub

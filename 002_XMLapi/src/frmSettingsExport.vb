@@ -198,7 +198,7 @@ Public Class frmSettingsExport
                         MsgBox("Error:" + sageOnLine.getLastErrorMessage)
                         Exit Sub
                     End If
-                    txtCompany.Text = company
+                    If company <> "" Then txtCompany.Text = company
                 Case "50"
                     Dim co As String = ""
                     Dim company As String = ""
@@ -208,7 +208,8 @@ Public Class frmSettingsExport
                     Me.Hide()
                     acc.ShowCompanySelection(co, company, filepath, False)
                     Me.Show()
-                    txtCompany.Text = company
+                    ' A cancelled selection hands back no company and leaves the field as it was.
+                    If company <> "" Then txtCompany.Text = company
                 Case "200"
                     Dim co As String = ""
                     Dim company As String = ""
@@ -216,10 +217,12 @@ Public Class frmSettingsExport
                     Me.Hide()
                     acc.ShowCompanySelection(co, company, filepath, False)
                     Me.Show()
-                    txtCompany.Text = company
+                    ' A cancelled selection hands back no company and leaves the field as it was.
+                    If company <> "" Then txtCompany.Text = company
             End Select
         Catch ex As Exception
-
+            MsgBox("Error:" + ex.Message)
+            Me.Show()
         End Try
 
     End Sub

@@ -92,6 +92,46 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub ExportQuotesAQuoteInTextAndWritesADecimalPointUnderACommaCulture()
+        Assert.True(New exportfieldMappingInfoClass().ReadInSettingsFromAccessDB(DBConnectionString, "Sage50cust", 1))
+        DropInIN("in.xml", "<Customer><CuCode>Q001</CuCode><CuName>The ""Best"" Ltd</CuName><CuCreditLimit>2500.5</CuCreditLimit></Customer>")
+        importFiles.ImportAllFilesInDirectory(True)
+        OpenCloseSDKTimer.OpenToolkit("DEMO01", "", "")
+        export.settings.exporttables.loadByCode("customer")
+        export.settings.exporttables.currentRec.criteria = New exportTablesClass.exportTableCriteriaRecClass With {.Columns = "CuCode,CuName,CuCreditLimit"}
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Call New exportSage50().exportDataForHourAndCode50(1, "customer", Out & "customer.csv")
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        Assert.Contains("""Q001"",""The """"Best"""" Ltd"",2500.500", Csv("customer"))
+    End Sub
+
+    ''' <summary>Purchase transactions keep to the suppliers written, deleted prices stay out, projects take their filter.</summary>
+    <Fact>
+    Public Sub ExportRun1KeepsToWrittenSuppliersLeavesOutDeletedPricesAndFiltersProjects()
+        File.WriteAllText(DataFolder & "/DEMO/PriceRecord.txt", "1" & vbTab & "REFERENCE=1" & vbTab & "EXT_REF=ABC001" & vbTab & "STOCK_CODE=PROD001" & vbTab & "TYPE:i=83" & vbLf &
+                          "2" & vbTab & "REFERENCE=2" & vbTab & "EXT_REF=ABC001" & vbTab & "STOCK_CODE=GONE01" & vbTab & "TYPE:i=83" & vbTab & "RECORD_DELETED:i=1" & vbLf)
+        File.WriteAllText(DataFolder & "/DEMO/Project.txt", "1" & vbTab & "Reference=P1" & vbTab & "Name=One" & vbLf & "2" & vbTab & "Reference=P2" & vbTab & "Name=Two" & vbLf)
+        DropInIN("in.xml", "<TransactionHeader><THTransType>PI</THTransType><THAccCode>SUP001</THAccCode><THCustRef>S-1</THCustRef><TransactionLine><TLDesc>Stuff</TLDesc><TLQty>2</TLQty><TLUnitPrice>20</TLUnitPrice><TLTaxCode>0</TLTaxCode></TransactionLine></TransactionHeader>")
+        importFiles.ImportAllFilesInDirectory(True)
+        export.settings.exporttables.loadByCode("supplier")
+        export.settings.exporttables.currentRec.criteria = New exportTablesClass.exportTableCriteriaRecClass With {.ConField = "SuCode", .Comparison = "equal", .ConValue = "NONE"}
+        export.settings.exporttables.loadByCode("project")
+        export.settings.exporttables.currentRec.Options = "CF"
+        export.settings.exporttables.currentRec.criteria = New exportTablesClass.exportTableCriteriaRecClass With {.ConField = "PjCode", .Comparison = "equal", .ConValue = "P2"}
+        ExportBehindProCheck(1)
+        Assert.DoesNotContain("SUP001", Csv("supplier"))
+        Assert.DoesNotContain("SUP001", Csv("TransHist"))
+        Assert.Contains("""ABC001"",""PROD001""", Csv("prices"))
+        Assert.DoesNotContain("GONE01", Csv("prices"))
+        Assert.Contains("""P2"",""Two""", Csv("project"))
+        Assert.DoesNotContain("P1", Csv("project"))
+    End Sub
+
+    <Fact>
     Public Sub ExportSettingsScreenSavesItsFileAndCancelReloadsIt()
         Dim f As New frmSettingsExport
         f.Show()
@@ -126,6 +166,19 @@ Public Class ExportTests
         f.Button4.PerformClick()
         export.settings.exporttables.loadByCode("customer")
         Assert.Equal("AB", export.settings.exporttables.currentRec.criteria.ConValue)
+    End Sub
+
+    <Fact>
+    Public Sub ExportSettingsCompanyPickKeepsTheFieldOnCancelAndShowsTheScreenAgainOnAnError()
+        Dim f As New frmSettingsExport
+        f.Show()
+        f.txtCompany.Text = "DEMO01"
+        WithDialog(Of frmCompanySelection)(Sub(c) c.Button2.PerformClick(), AddressOf f.Button1.PerformClick)
+        Assert.Equal("DEMO01", f.txtCompany.Text)
+        acc = Nothing ' no accounts link: the selection throws; its message box is closed
+        WithDialog(Of Form)(Sub(m) m.Close(), AddressOf f.Button1.PerformClick)
+        Assert.True(f.Visible)
+        f.Close()
     End Sub
 
     ''' <summary>Menu Export XML Tag List: the entities are ticked in its dialog, its message box closed.</summary>

@@ -42,6 +42,18 @@ Public Class StartTests
         Assert.False(saved.Contains("company pw") Or saved.Contains("mail pw") Or saved.Contains("sftp pw"))
     End Sub
 
+    <Fact>
+    Public Sub Settings_CompanyPickKeepsTheFieldOnCancelAndShowsTheScreenAgainOnAnError()
+        Dim f As New frmSettings With {.onStartUp = True}
+        f.Show()
+        WithDialog(Of frmCompanySelection)(Sub(c) c.Button2.PerformClick(), AddressOf f.Button1.PerformClick)
+        Assert.Equal("DEMO01", f.txtCompany.Text)
+        acc = Nothing ' no accounts link: the selection throws; its message box is closed
+        WithDialog(Of Form)(Sub(m) m.Close(), AddressOf f.Button1.PerformClick)
+        Assert.True(f.Visible)
+        f.Close()
+    End Sub
+
     ''' <summary>
     ''' The start's folder watchers (main.StartDirectoryMonitoring) with the main screen's queue
     ''' running, as initialise leaves it: from behind its licence check.
