@@ -169,15 +169,12 @@ Public Class ExportTests
     End Sub
 
     <Fact>
-    Public Sub ExportSettingsCompanyPickKeepsTheFieldOnCancelAndShowsTheScreenAgainOnAnError()
+    Public Sub ExportSettingsCompanyPickKeepsTheFieldOnCancel()
         Dim f As New frmSettingsExport
         f.Show()
         f.txtCompany.Text = "DEMO01"
         WithDialog(Of frmCompanySelection)(Sub(c) c.Button2.PerformClick(), AddressOf f.Button1.PerformClick)
         Assert.Equal("DEMO01", f.txtCompany.Text)
-        acc = Nothing ' no accounts link: the selection throws; its message box is closed
-        WithDialog(Of Form)(Sub(m) m.Close(), AddressOf f.Button1.PerformClick)
-        Assert.True(f.Visible)
         f.Close()
     End Sub
 

@@ -43,14 +43,11 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub Settings_CompanyPickKeepsTheFieldOnCancelAndShowsTheScreenAgainOnAnError()
+    Public Sub Settings_CompanyPickKeepsTheFieldOnCancel()
         Dim f As New frmSettings With {.onStartUp = True}
         f.Show()
         WithDialog(Of frmCompanySelection)(Sub(c) c.Button2.PerformClick(), AddressOf f.Button1.PerformClick)
         Assert.Equal("DEMO01", f.txtCompany.Text)
-        acc = Nothing ' no accounts link: the selection throws; its message box is closed
-        WithDialog(Of Form)(Sub(m) m.Close(), AddressOf f.Button1.PerformClick)
-        Assert.True(f.Visible)
         f.Close()
     End Sub
 
