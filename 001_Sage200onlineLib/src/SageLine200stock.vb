@@ -49,6 +49,7 @@ Public Class SageLine200stock
         recListCode.Clear()
         recListID.Clear()
         lookup.ResetAllCache()
+        stock_settings.ResetAllCache()
     End Sub
 
     Public Function validate(code As String, Optional searchType As stockSearchTypes = stockSearchTypes.code) As Boolean

@@ -219,7 +219,7 @@ Public Class LibraryTests
         With acc.curDB.stock.stock_settings
             Assert.False(.use_multiple_locations)
             File.WriteAllText(f, "[{""id"":1,""use_multiple_locations"":true}]")
-            .ResetAllCache()
+            acc.ResetAllCache()
             Assert.True(.use_multiple_locations)
         End With
     End Sub
