@@ -426,8 +426,8 @@ Public Class SageLine50job
         Public Overrides Sub LoadRecsIfNeedBe()
             If listRead Then Return
 
-            Dim itms As Object = ows.CreateProjectCostType
-            Dim ooItem As Object = ows.CreateProjectCostTypes
+            Dim itms As Object = ows.CreateProjectResource
+            Dim ooItem As Object = ows.CreateProjectResources
             Dim acDesc As String = ""
             Dim i As Long = 1
             Dim acRef As String = ""

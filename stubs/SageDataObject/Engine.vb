@@ -164,12 +164,6 @@ Namespace SageDataObjectStandIn
         Public Function CreateProjectCostCodes() As List(Of Object)
             Return Items("ProjectCostCode", "REFERENCE")
         End Function
-        Public Function CreateProjectCostType() As SdoItem
-            Return New SdoItem(Me, "ProjectCostType", "REFERENCE", Nothing)
-        End Function
-        Public Function CreateProjectCostTypes() As List(Of Object)
-            Return Items("ProjectCostType", "REFERENCE")
-        End Function
         Public Function CreateProjectResource() As SdoItem
             Return New SdoItem(Me, "ProjectResource", "REFERENCE", Nothing)
         End Function

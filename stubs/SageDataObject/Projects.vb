@@ -71,7 +71,7 @@ Namespace SageDataObjectStandIn
 
     ''' <summary>
     ''' A row of a small code table, loaded by key field (or by record number when the key is "#"):
-    ''' ProjectStatus/ProjectCostCode/ProjectCostType/ProjectResource (REFERENCE, NAME, DESCRIPTION), CountryCodeData (COUNTRY_CODE, COUNTRY_NAME),
+    ''' ProjectStatus/ProjectCostCode/ProjectResource (REFERENCE, NAME, DESCRIPTION), CountryCodeData (COUNTRY_CODE, COUNTRY_NAME),
     ''' CharityFund (FUNDID, DESCRIPTION), DisputedReason (NAME; DisputeReasonID = record number unless stored).
     ''' </summary>
     Public Class SdoItem

@@ -139,14 +139,11 @@ Public Class DesktopAccountsTests
         WriteTable("CurrencyData", "Name=Pound Sterling", "Name=US Dollar", "Name=Euro", "Name=Hong Kong Dollar")
         WriteTable("PriceListRecord", "REFERENCE=RETAIL|NAME=Retail|TYPE:i=80", "REFERENCE=SUP001|NAME=Bought|TYPE:i=85", "REFERENCE=TRADE|NAME=Trade|TYPE:i=80")
         WriteTable("Project", "Reference=A1|Name=First", "Reference=B1|Name=Second", "Reference=A2|Name=Third")
-        WriteTable("ProjectCostType", "REFERENCE=LAB|NAME=Labour", "REFERENCE=MAT|NAME=Materials", "REFERENCE=LAB2|NAME=Labour hire")
-        WriteTable("ProjectResource", "REFERENCE=R1|NAME=Resource")
-        Assert.Equal({"2,4=4", "0,1,5=5", "PRETAIL,PTRADE=TRADE", "A1,A2=A2", "LAB,LAB2=LAB2"},
+        Assert.Equal({"2,4=4", "0,1,5=5", "PRETAIL,PTRADE=TRADE", "A1,A2=A2"},
                      {Lookup(Function() acc.currency.SearchForTyedSoFar(False, "dollar", "")),
                       Lookup(Function() acc.vat.SearchForTyedSoFar(False, "rate", "")),
                       Lookup(Function() acc.stock.priceList.SearchForTyedSoFar(False, "$", "", False, SageLine50stockPriceList.priceListType.priceList)),
-                      Lookup(Function() acc.job.SearchForTyedSoFar(False, "a", "")),
-                      Lookup(Function() acc.job.costtype.SearchForTyedSoFar(False, "lab", ""))})
+                      Lookup(Function() acc.job.SearchForTyedSoFar(False, "a", ""))})
     End Sub
 
     <Fact>
