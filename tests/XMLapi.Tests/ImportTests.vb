@@ -163,12 +163,14 @@ Public Class ImportTests
 
     <Fact>
     Public Sub MappingRulesAreApplied()
-        Rules("CUNAME=FullName, onlyOnCreate", "CUCREDITLIMIT, listPairRequired(""Big,5000,Small,100"")", "CUDEFNOMCODE, default(""5000"")", "LISTCOUNTRYCODE, listPair(""UK,GB"")")
-        File.AppendAllText(DataFolder & "\DEMO\CountryCodeData.txt", "1" & vbTab & "COUNTRY_CODE=GB" & vbTab & "COUNTRY_NAME=UK" & vbLf)
+        ' A commented line and a list given twice do not stop the rules after them.
+        Rules("LISTCOUNTRYCODE, listPair(""UK,GB"")", "/ /CUNAME=Commented", "LISTCOUNTRYCODE, listPair(""UK,GB,Eire,IE"")",
+              "CUNAME=FullName, onlyOnCreate", "CUCREDITLIMIT, listPairRequired(""Big,5000,Small,100"")", "CUDEFNOMCODE, default(""5000"")")
+        File.AppendAllText(DataFolder & "\DEMO\CountryCodeData.txt", "1" & vbTab & "COUNTRY_CODE=GB" & vbTab & "COUNTRY_NAME=UK" & vbLf & "2" & vbTab & "COUNTRY_CODE=IE" & vbTab & "COUNTRY_NAME=Ireland" & vbLf)
         Assert.True(Import("map.xml", "<Customer><CuCode>NEW5</CuCode><FullName>Five Ltd</FullName><CuCreditLimit>Big</CuCreditLimit><CuCountryCode>UK</CuCountryCode></Customer>" &
-            "<Customer><CuCode>ABC001</CuCode><FullName>Renamed</FullName><CuCreditLimit>Small</CuCreditLimit></Customer>"))
+            "<Customer><CuCode>ABC001</CuCode><FullName>Renamed</FullName><CuCreditLimit>Small</CuCreditLimit><CuCountryCode>Eire</CuCountryCode></Customer>"))
         Rec("SalesRecord", "ACCOUNT_REF=NEW5", "NAME=Five Ltd", "COUNTRY_CODE=GB", "CREDIT_LIMIT:n=5000", "DEF_NOM_CODE=5000")
-        Rec("SalesRecord", "ACCOUNT_REF=ABC001", "NAME=ABC Trading Ltd", "CREDIT_LIMIT:n=100", "DEF_NOM_CODE=4000")
+        Rec("SalesRecord", "ACCOUNT_REF=ABC001", "NAME=ABC Trading Ltd", "COUNTRY_CODE=IE", "CREDIT_LIMIT:n=100", "DEF_NOM_CODE=4000")
         Assert.False(Import("bad.xml", "<Customer><CuCode>NEW6</CuCode><CuCreditLimit>Huge</CuCreditLimit></Customer>"))
         Assert.Contains("CuCreditLimit value 'Huge' is not in its conversion list", Failed("bad.xml"))
     End Sub
