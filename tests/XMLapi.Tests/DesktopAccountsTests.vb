@@ -69,6 +69,8 @@ Public Class DesktopAccountsTests
         Running()
         Assert.Equal("", acc.sysSettings.CompCode)
         Assert.Equal("Demo Company Ltd", OpenCloseSDKTimer.OpenToolkit("DEMO01", "", ""))
+        AddSecondCompany()
+        Assert.Equal("Demo Second Ltd", OpenCloseSDKTimer.OpenToolkit("DEMO02", "", ""))
         OpenCloseSDKTimer.CloseToolkit()
         Assert.Equal("", acc.curDB.CompanyList_Name)
     End Sub
