@@ -79,6 +79,7 @@ Public Class DesktopAccountsTests
     Public Sub OpenClose_UnknownCodeIsInvalidAndLogsTheCompanies()
         Assert.Equal("#INVALID", OpenCloseSDKTimer.OpenToolkit("NOPE01", "", ""))
         Assert.Contains("ERROR Company:NOPE01 is invalid. Values are DEMO01=Demo Company Ltd", File.ReadAllText(LogDirectory & "\Error1.log"))
+        Assert.Equal({"Demo Company Ltd", ""}, {acc.getCompanyNameFromCode("DEMO01"), acc.getCompanyNameFromCode("NOPE01")})
     End Sub
 
     Private Sub Post(type As Integer, account As String, nominal As String, net As Double, tax As Double)
