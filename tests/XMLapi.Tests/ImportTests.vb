@@ -159,6 +159,8 @@ Public Class ImportTests
         Rec("StockRecord", "STOCK_CODE=PROD001", "QTY_IN_STOCK:n=12")
         Rec("StockTran", "Reference=ADJ1", "Type:i=1", "Quantity:n=5", "COST_PRICE:n=6", "SALES_PRICE:n=10")
         Rec("StockTran", "Type:i=2", "Quantity:n=3")
+        Assert.False(Import("bad.xml", "<MoveHeader><THAdjType>XX</THAdjType><MoveLine><TLProduct>PROD001</TLProduct><TLQty>1</TLQty></MoveLine></MoveHeader>"))
+        Assert.Contains("At position:MoveHeader : ImportXMLRecord", Failed("bad.xml"))
     End Sub
 
     <Fact>
