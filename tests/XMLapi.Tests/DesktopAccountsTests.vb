@@ -142,11 +142,13 @@ Public Class DesktopAccountsTests
         WriteTable("CurrencyData", "Name=Pound Sterling", "Name=US Dollar", "Name=Euro", "Name=Hong Kong Dollar")
         WriteTable("PriceListRecord", "REFERENCE=RETAIL|NAME=Retail|TYPE:i=80", "REFERENCE=SUP001|NAME=Bought|TYPE:i=85", "REFERENCE=TRADE|NAME=Trade|TYPE:i=80")
         WriteTable("Project", "Reference=A1|Name=First", "Reference=B1|Name=Second", "Reference=A2|Name=Third")
-        Assert.Equal({"2,4=4", "0,1,5=5", "PRETAIL,PTRADE=TRADE", "A1,A2=A2"},
+        WriteTable("ProjectResource", "REFERENCE=LAB|NAME=Labour", "REFERENCE=MAT|NAME=Materials", "REFERENCE=LAB2|NAME=Labour hire")
+        Assert.Equal({"2,4=4", "0,1,5=5", "PRETAIL,PTRADE=TRADE", "A1,A2=A2", "LAB,LAB2=LAB2"},
                      {Lookup(Function() acc.currency.SearchForTyedSoFar(False, "dollar", "")),
                       Lookup(Function() acc.vat.SearchForTyedSoFar(False, "rate", "")),
                       Lookup(Function() acc.stock.priceList.SearchForTyedSoFar(False, "$", "", False, SageLine50stockPriceList.priceListType.priceList)),
-                      Lookup(Function() acc.job.SearchForTyedSoFar(False, "a", ""))})
+                      Lookup(Function() acc.job.SearchForTyedSoFar(False, "a", "")),
+                      Lookup(Function() acc.job.resources.SearchForTyedSoFar(False, "lab", ""))})
     End Sub
 
     <Fact>
