@@ -74,7 +74,7 @@ Public Class csvExportClass
         If IsNothing(t) Then
             If lineHasData Then line.Append(",""""") Else line.Append("""""")
         Else
-            If lineHasData Then line.Append(",""" & Replace(t.ToString, """", """""") & """") Else line.Append("""" & Replace(t.ToString, """", """""") & """")
+            appendLineData(t.ToString)
         End If
         lineHasData = True
     End Sub
