@@ -38,17 +38,12 @@ Public Class LibraryTests
     <Fact>
     Public Sub Companies_PickInSelectionDialog()
         ' Picks the second row and confirms, as the user would, once the dialog is up.
-        Dim pick As EventHandler = Sub()
-                                       Dim frm = Application.OpenForms.OfType(Of Sage200onlineLib.frmCompanySelection).FirstOrDefault(Function(f) f.Visible)
-                                       If frm Is Nothing Then Return
-                                       Dim list = frm.Controls.OfType(Of ListView).First
-                                       If list.Items.Count > 1 Then list.Items(1).Selected = True
-                                       frm.SelectCompany()
-                                   End Sub
-        AddHandler Application.Idle, pick
-        Dim name As String = "", code As String = "", site As String = ""
-        Dim ok As Boolean = acc.ShowCompanySelection(name, code, site)
-        RemoveHandler Application.Idle, pick
+        Dim name As String = "", code As String = "", site As String = "", ok As Boolean
+        ProgramTestBase.WithDialog(Of Sage200onlineLib.frmCompanySelection)(Sub(frm)
+                                                                                 Dim list = frm.Controls.OfType(Of ListView).First
+                                                                                 If list.Items.Count > 1 Then list.Items(1).Selected = True
+                                                                                 frm.SelectCompany()
+                                                                             End Sub, Sub() ok = acc.ShowCompanySelection(name, code, site))
         Assert.True(ok)
         Assert.Equal({"Brightwater Supplies", "BRIG01", "site2"}, {name, code, site})
     End Sub
@@ -149,16 +144,12 @@ Public Class LibraryTests
             Assert.Equal("French Republic", .getNameByCode("FR"))
             ' GB and GR both start with G but are not next to each other: the list shows both.
             .Search_AllowNameSearch = False
-            Dim pick As EventHandler = Sub()
-                                           Dim frm = Application.OpenForms.OfType(Of frmDisplayList3Col).FirstOrDefault(Function(f) f.Visible)
-                                           If frm Is Nothing Then Return
-                                           Dim list = frm.Controls.OfType(Of ListView).First
-                                           list.Items(list.Items.Count - 1).Selected = True
-                                           frm.Selected()
-                                       End Sub
-            AddHandler Application.Idle, pick
-            Dim found As String = .SearchForTyedSoFar("G", True)
-            RemoveHandler Application.Idle, pick
+            Dim found As String = ""
+            ProgramTestBase.WithDialog(Of frmDisplayList3Col)(Sub(frm)
+                                                                  Dim list = frm.Controls.OfType(Of ListView).First
+                                                                  list.Items(list.Items.Count - 1).Selected = True
+                                                                  frm.Selected()
+                                                              End Sub, Sub() found = acc.curDB.lookup.country_codes.SearchForTyedSoFar("G", True))
             Assert.Equal("GR, Greece", found)
         End With
     End Sub

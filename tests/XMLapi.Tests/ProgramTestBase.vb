@@ -80,7 +80,7 @@ Public MustInherit Class ProgramTestBase
     End Sub
 
     ''' <summary>Runs act while answering the first visible dialog of type T with answer.</summary>
-    Protected Shared Sub WithDialog(Of T As Form)(answer As Action(Of T), act As Action)
+    Friend Shared Sub WithDialog(Of T As Form)(answer As Action(Of T), act As Action)
         Dim h As EventHandler = Sub()
                                     Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible)
                                     If f IsNot Nothing Then answer(f)
