@@ -7,7 +7,7 @@ Imports Xunit
 <Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Each test gets a fresh copy of the library's example data (001_Sage200onlineLib/example/APIData,
+''' Each test gets a fresh copy of the library's example data (Sage200onlineLib/example/APIData,
 ''' linked into the output as APIData) as the replacement client's folder, a cache folder inside it,
 ''' and the library opened on the first company, ACME01.
 ''' </summary>

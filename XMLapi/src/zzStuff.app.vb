@@ -5,7 +5,7 @@ Imports Microsoft.Win32
 
 ''' <summary>
 ''' The program's part of the helper object behind Tools; the shared part is
-''' 001_Sage200onlineLib/src/zzStuff.vb.
+''' Sage200onlineLib/src/zzStuff.vb.
 ''' </summary>
 Partial Friend Class zzStuff
     Public logs As New zzLogs
