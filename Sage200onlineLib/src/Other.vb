@@ -68,11 +68,11 @@ Public Class SageLine200department
                 Dim js = Newtonsoft.Json.JsonConvert.DeserializeObject(Of IEnumerable(Of jsonDepartment))(ret)
 
 
-                For Each dkcKey As jsonDepartment In js
+                For Each department As jsonDepartment In js
                     newRec = New recordClass
-                    newRec.id = dkcKey.id
-                    newRec.code = dkcKey.code
-                    newRec.name = dkcKey.name
+                    newRec.id = department.id
+                    newRec.code = department.code
+                    newRec.name = department.name
                     ' With a duplicate code or id the first record wins, but RecCount still counts
                     ' every record, so it can exceed the lookup sizes.
                     If recListCode.ContainsKey(newRec.code) = False Then recListCode.Add(newRec.code, newRec)
@@ -279,17 +279,17 @@ Public Class SageLine200glLookup
                     Dim js = Newtonsoft.Json.JsonConvert.DeserializeObject(Of IEnumerable(Of nominal_report_categories))(ret)
 
 
-                    For Each dkcKey As nominal_report_categories In js
+                    For Each category As nominal_report_categories In js
                         ' Records without a description are skipped and not counted; a Nothing
                         ' description also compares equal to "" here.
-                        If dkcKey.description <> "" Then
+                        If category.description <> "" Then
                             newRec = New recordClass
-                            newRec.id = dkcKey.id
-                            newRec.code = dkcKey.code
-                            newRec.name = dkcKey.description
+                            newRec.id = category.id
+                            newRec.code = category.code
+                            newRec.name = category.description
                             ' The full record is kept so the getters can return every field, not
                             ' just code and name.
-                            newRec.obj = dkcKey
+                            newRec.obj = category
                             If recListCode.ContainsKey(newRec.code) = False Then recListCode.Add(newRec.code, newRec)
                             If recListID.ContainsKey(newRec.id) = False Then recListID.Add(newRec.id, newRec)
                             RecCount += 1
