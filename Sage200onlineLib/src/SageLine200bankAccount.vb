@@ -54,7 +54,7 @@ Public Class SageLine200bankAccount
         If listRead And Not dataHasChanged Then
             Exit Function
         End If
-        Dim questionID As Long = 0
+        Dim recCount As Long = 0
         ' The lists are cleared before fetching, so a failed fetch leaves them empty.
         recListCode.Clear()
         recListID.Clear()
@@ -88,7 +88,7 @@ Public Class SageLine200bankAccount
                         End If
                         ' Counts every row that has a code, including duplicates that were not
                         ' added.
-                        questionID = questionID + 1
+                        recCount = recCount + 1
                     End If
                 Next
                 ' The changed flag clears only when data arrived. listRead is set regardless, so
@@ -104,7 +104,7 @@ Public Class SageLine200bankAccount
             globalsStuff.DataErrorText = ex.Message
         End Try
         listRead = True
-        Return questionID
+        Return recCount
     End Function
 
 
