@@ -101,20 +101,20 @@ Public Class SageLine200transactionLookup
                         ' A missing name also fails this test, since VB compares Nothing as an
                         ' empty string. Such records are neither keyed nor counted.
                         If rec.name <> "" Then
-                            Dim newCust As New recordClass
-                            newCust.id = rec.id
+                            Dim newRec As New recordClass
+                            newRec.id = rec.id
                             ' Payment methods have no separate code field, so the name is the
                             ' lookup code and the description is used as the display name.
-                            newCust.code = rec.name
-                            newCust.name = rec.description
-                            newCust.obj = rec
+                            newRec.code = rec.name
+                            newRec.name = rec.description
+                            newRec.obj = rec
 
                             ' only add the record if the reference doesn't already exist
-                            If Not recListCode.ContainsKey(newCust.code) Then
-                                recListCode.Add(newCust.code, newCust)
+                            If Not recListCode.ContainsKey(newRec.code) Then
+                                recListCode.Add(newRec.code, newRec)
                             End If
-                            If Not recListID.ContainsKey(newCust.id) Then
-                                recListID.Add(newCust.id, newCust)
+                            If Not recListID.ContainsKey(newRec.id) Then
+                                recListID.Add(newRec.id, newRec)
                             End If
                             ' Duplicates are still counted, so the total can exceed the number
                             ' of keyed records. The first record with a given code or id is
@@ -219,20 +219,20 @@ Public Class SageLine200transactionLookup
                     Dim tempList As IEnumerable(Of sop_additional_charges) = JsonConvert.DeserializeObject(Of IEnumerable(Of sop_additional_charges))(jsonData)
                     For Each rec As sop_additional_charges In tempList
                         If rec.name <> "" Then
-                            Dim newCust As New recordClass
-                            newCust.id = rec.id
+                            Dim newRec As New recordClass
+                            newRec.id = rec.id
                             ' Unlike payment methods, charges have a real code field. Records
                             ' are still filtered on name, not on code.
-                            newCust.code = rec.code
-                            newCust.name = rec.name
-                            newCust.obj = rec
+                            newRec.code = rec.code
+                            newRec.name = rec.name
+                            newRec.obj = rec
 
                             ' only add the record if the reference doesn't already exist
-                            If Not recListCode.ContainsKey(newCust.code) Then
-                                recListCode.Add(newCust.code, newCust)
+                            If Not recListCode.ContainsKey(newRec.code) Then
+                                recListCode.Add(newRec.code, newRec)
                             End If
-                            If Not recListID.ContainsKey(newCust.id) Then
-                                recListID.Add(newCust.id, newCust)
+                            If Not recListID.ContainsKey(newRec.id) Then
+                                recListID.Add(newRec.id, newRec)
                             End If
                             TotalRecsRead = TotalRecsRead + 1
                         End If
