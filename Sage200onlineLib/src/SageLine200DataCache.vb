@@ -99,20 +99,20 @@ Public Class SageLine200customer_contacts
 
             jsonResult = globalsStuff.apiClient.Get(jsonEndPoint & "?$filter=customer_id eq " & currentAccountID)
             If jsonResult <> "" Then
-                Dim invCodes As IEnumerable(Of customer_contacts)
+                Dim contacts As IEnumerable(Of customer_contacts)
                 ' A response that is not a JSON array throws here and is reported through
                 ' DataErrorText by the last Catch.
-                invCodes = JsonConvert.DeserializeObject(Of IEnumerable(Of customer_contacts))(jsonResult)
-                For Each invCode As customer_contacts In invCodes
+                contacts = JsonConvert.DeserializeObject(Of IEnumerable(Of customer_contacts))(jsonResult)
+                For Each contact As customer_contacts In contacts
                     Dim newRec As New recordClass
-                    newRec.id = invCode.id
+                    newRec.id = contact.id
                     ' The code key is taken from the numeric id, so a lookup by code uses the
                     ' id (id 42 is found by code "42").
-                    newRec.code = invCode.id
+                    newRec.code = contact.id
                     ' Built from first and last name only. "Ann" and "Lee" give "Ann Lee", and
                     ' a missing first name gives " Lee".
-                    newRec.name = invCode.first_name & " " & invCode.last_name
-                    newRec.obj = invCode
+                    newRec.name = contact.first_name & " " & contact.last_name
+                    newRec.obj = contact
                     ' If the same id arrives twice, the first record is kept, but both are
                     ' still counted in recnum.
                     If Not recListCode.ContainsKey(newRec.code) Then recListCode.Add(newRec.code, newRec)
@@ -246,20 +246,20 @@ Public Class SageLine200customer_delivery_addresses
 
             jsonResult = globalsStuff.apiClient.Get(jsonEndPoint & "?$filter=customer_id eq " & currentAccountID)
             If jsonResult <> "" Then
-                Dim invCodes As IEnumerable(Of customer_delivery_addresses)
-                invCodes = JsonConvert.DeserializeObject(Of IEnumerable(Of customer_delivery_addresses))(jsonResult)
-                For Each invCode As customer_delivery_addresses In invCodes
+                Dim addresses As IEnumerable(Of customer_delivery_addresses)
+                addresses = JsonConvert.DeserializeObject(Of IEnumerable(Of customer_delivery_addresses))(jsonResult)
+                For Each address As customer_delivery_addresses In addresses
                     ' In VB this comparison treats Nothing as "", so addresses with a null or
                     ' empty description are skipped and never counted.
-                    If invCode.description <> "" Then
+                    If address.description <> "" Then
                         Dim newRec As New recordClass
-                        newRec.id = invCode.id
-                        newRec.code = invCode.id
-                        newRec.name = invCode.description
-                        newRec.obj = invCode
+                        newRec.id = address.id
+                        newRec.code = address.id
+                        newRec.name = address.description
+                        newRec.obj = address
                         ' Only addresses that have a description can become the default. If
                         ' several are marked default, the last one read wins.
-                        If invCode.is_default Then defaultID = invCode.id
+                        If address.is_default Then defaultID = address.id
                         If Not recListCode.ContainsKey(newRec.code) Then recListCode.Add(newRec.code, newRec)
                         If (Not recListID.ContainsKey(newRec.id)) Then recListID.Add(newRec.id, newRec)
                         recnum += 1
@@ -339,17 +339,17 @@ Public Class SageLine200salutations
             End If
 
             If jsonResult <> "" Then
-                Dim invCodes As IEnumerable(Of salutations)
-                invCodes = JsonConvert.DeserializeObject(Of IEnumerable(Of salutations))(jsonResult)
-                For Each invCode As salutations In invCodes
-                    If invCode.description <> "" Then
+                Dim salutationList As IEnumerable(Of salutations)
+                salutationList = JsonConvert.DeserializeObject(Of IEnumerable(Of salutations))(jsonResult)
+                For Each salutation As salutations In salutationList
+                    If salutation.description <> "" Then
                         Dim newRec As New recordClass
-                        newRec.id = invCode.id
+                        newRec.id = salutation.id
                         ' The salutation's own code is not used for the key. Code lookups use
                         ' the id as text, like the other lists.
-                        newRec.code = invCode.id
-                        newRec.name = invCode.description
-                        newRec.obj = invCode
+                        newRec.code = salutation.id
+                        newRec.name = salutation.description
+                        newRec.obj = salutation
                         If Not recListCode.ContainsKey(newRec.code) Then recListCode.Add(newRec.code, newRec)
                         If (Not recListID.ContainsKey(newRec.id)) Then recListID.Add(newRec.id, newRec)
                         recnum += 1
