@@ -12,9 +12,9 @@ Public Class frmDisplayList3Col
     ''' leaves the ret fields readable.
     ''' </summary>
     Sub Selected()
-        For Each SelectedCustomer As ListViewItem In ListViewBox.SelectedItems
-            ret_Code = SelectedCustomer.SubItems(0).Text
-            ret_Desc = SelectedCustomer.SubItems(1).Text
+        For Each selectedItem As ListViewItem In ListViewBox.SelectedItems
+            ret_Code = selectedItem.SubItems(0).Text
+            ret_Desc = selectedItem.SubItems(1).Text
         Next
         retOk = True
         Me.Hide()
