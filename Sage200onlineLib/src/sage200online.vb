@@ -235,7 +235,6 @@ Public Class sage200online
     ''' them.
     ''' </summary>
     Private Function GetOLEcode(CompanyName As String) As String
-        Dim ret As String = ""
         Dim cnt As Long = 1
         CompanyName = CompanyName.Replace(" ", "")
         Dim subst As String = UCase(Left(CompanyName, 4)) & Format(cnt, "00")
@@ -253,8 +252,7 @@ Public Class sage200online
             Next
             Exit While
         End While
-        ret = subst
-        Return ret
+        Return subst
     End Function
     Private Function GetCompanyList(reread As Boolean) As Boolean
         'returns true if OK
