@@ -686,9 +686,9 @@ Public Class exportSage50
 
                 ' The outstanding amount is net plus tax minus paid, at 2 dp, e.g. 100 + 20 - 50 =
                 ' 70.
-                Dim locomv As Double = acc.functions.roundDp(oHeaderData.Fields.Item("Net_Amount").Value + oHeaderData.Fields.Item("Tax_Amount").Value - oHeaderData.Fields.Item("Amount_Paid").Value, 2)
+                Dim outstanding As Double = acc.functions.roundDp(oHeaderData.Fields.Item("Net_Amount").Value + oHeaderData.Fields.Item("Tax_Amount").Value - oHeaderData.Fields.Item("Amount_Paid").Value, 2)
 
-                If applyCriteriaToAuditTrial(params, oHeaderData, ACCOUNT_REF, POSTED_DATE, transTypeCode, locomv) Then
+                If applyCriteriaToAuditTrial(params, oHeaderData, ACCOUNT_REF, POSTED_DATE, transTypeCode, outstanding) Then
 
                     Dim transHistColumnsOneRec As String = ""
 
@@ -706,7 +706,7 @@ Public Class exportSage50
                             Case "transOutstanding"
                                 ' Any non-zero balance, including a negative one, counts as
                                 ' outstanding (1).
-                                If locomv = 0 Then
+                                If outstanding = 0 Then
                                     csvTransHist.appendLineData(0)
                                 Else
                                     csvTransHist.appendLineData(1)
@@ -714,7 +714,7 @@ Public Class exportSage50
                             Case "TYPE"
                                 csvTransHist.appendLineData(transTypeCode)
                             Case "outstanding"
-                                csvTransHist.appendLineData(locomv)
+                                csvTransHist.appendLineData(outstanding)
                             Case "recordNumber"
                                 Dim recnum As Long = oHeaderData.RecordNumber
                                 csvTransHist.appendLineData(recnum)
