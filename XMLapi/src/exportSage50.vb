@@ -541,19 +541,19 @@ Public Class exportSage50
     ''' outstanding amount lets old transactions through.
     ''' </summary>
     Function applyCriteriaToAuditTrial(ByRef params As paramsClass, oHeaderData As Object, ACCOUNT_REF As String, transDate As Date, transTypeTxt As String, outstanding As Double) As Boolean
-        Dim whateverWeRead As Boolean = False
+        Dim passedCustomerCheck As Boolean = False
 
         If params.mustRelateToCustomerLists Then
             If Not customerWritten.ContainsKey(ACCOUNT_REF) Then Return False
             ' Passing the customer check skips the supplier check for this row.
-            whateverWeRead = True
+            passedCustomerCheck = True
         End If
 
         If params.mustRelatePriceList Then
             If (Not customerPriceListWritten.ContainsKey(ACCOUNT_REF)) Then Return False
         End If
 
-        If Not whateverWeRead Then
+        If Not passedCustomerCheck Then
             If params.mustRelateToSupplierLists Then
                 If Not supplierWritten.ContainsKey(ACCOUNT_REF) Then Return False
             End If
