@@ -280,11 +280,11 @@ Public Class exportSage50
                             csvExport.appendLineData(oFields.Item("EXT_REF").Value)
                         Case "PpCalcMethod", "PlType"
                             Select Case CLng(oFields.Item("TYPE").Value)
-                                Case 80 '"P" price list 
+                                Case SageLine50stockPriceList.priceListType.priceList '"P" price list 
                                     csvExport.appendLineData("Price List")
-                                Case 83 '"S" scustomer special 
+                                Case SageLine50stockPriceList.priceListType.custSpecialPrice '"S" scustomer special 
                                     csvExport.appendLineData("Customer Special")
-                                Case 85 '"U" supplier price 
+                                Case SageLine50stockPriceList.priceListType.supplier '"U" supplier price 
                                     csvExport.appendLineData("Suplier Price")
                             End Select
                         Case "PpDiscType"
@@ -584,13 +584,13 @@ Public Class exportSage50
     Function applyCriteriaForPrices(ByRef params As paramsClass, oFields As Object, primaryKeyCode As String, DeleteFieldName As String, discType As Long) As Boolean
         If DeleteFieldName <> "" AndAlso oFields.Item(DeleteFieldName).value <> 0 Then Return False
         Select Case discType
-            Case 80 '"P" price list 
+            Case SageLine50stockPriceList.priceListType.priceList '"P" price list 
                 If (customerPriceListWritten.ContainsKey(primaryKeyCode)) Then Return True
 
-            Case 83 '"S" scustomer special 
+            Case SageLine50stockPriceList.priceListType.custSpecialPrice '"S" scustomer special 
 
                 If (customerWritten.ContainsKey(primaryKeyCode)) Then Return True
-            Case 85 '"U" supplier price 
+            Case SageLine50stockPriceList.priceListType.supplier '"U" supplier price 
 
                 If (supplierWritten.ContainsKey(primaryKeyCode)) Then Return True
         End Select
