@@ -173,9 +173,8 @@ Public Class frmSettingsExport
         ' even if the dialog is later cancelled.
         saveAndLoad(True)
         Me.Cursor = Cursors.WaitCursor
-        Dim x As Long = export.uploadSFTPFiles(True)
         ' Any nonzero result counts as success.
-        If x Then
+        If export.uploadSFTPFiles(True) Then
             Me.Cursor = Cursors.Default
             MsgBox("Run OK but check results")
         Else
