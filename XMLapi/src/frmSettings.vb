@@ -199,43 +199,43 @@ Public Class frmSettings
             Select Case Globals.settings.AccountsAppID
                 Case "200STD", "200EXT"
 
-                    Dim selCompanyDir As String = ""
                     Dim selCompanyName As String = ""
+                    Dim selCompanyCode As String = ""
                     Dim selver As String = ""
 
-                    ' ShowCompanySelection hands back name, code and site, so selCompanyDir takes the
-                    ' name and selCompanyName the code: the field reads "code, name", and OpenToolkit
+                    ' ShowCompanySelection hands back name, code and site, so selCompanyName takes the
+                    ' name and selCompanyCode the code: the field reads "code, name", and OpenToolkit
                     ' and the export take the code before the comma.
-                    Globals.sageOnLine.ShowCompanySelection(selCompanyDir, selCompanyName, selver)
+                    Globals.sageOnLine.ShowCompanySelection(selCompanyName, selCompanyCode, selver)
                     If Globals.sageOnLine.getLastErrorMessage <> "" Then
                         MsgBox("Error:" + Globals.sageOnLine.getLastErrorMessage)
-                    ElseIf selCompanyName <> "" Then
-                        txtCompany.Text = selCompanyName + ", " + selCompanyDir
+                    ElseIf selCompanyCode <> "" Then
+                        txtCompany.Text = selCompanyCode + ", " + selCompanyName
                     End If
 
                 ' This form is hidden while the company dialog is open, then shown again. The
                 ' field is written as "code, name", as above.
                 Case "50"
-                    Dim selCompanyDir As String = ""
                     Dim selCompanyName As String = ""
+                    Dim selCompanyCode As String = ""
                     Dim selver As String = ""
                     Me.Hide()
                     Dim init As Boolean = False
-                    Globals.acc.ShowCompanySelection(selCompanyDir, selCompanyName, selver, init)
+                    Globals.acc.ShowCompanySelection(selCompanyName, selCompanyCode, selver, init)
                     Me.Show()
                     ' A cancelled selection hands back no code and leaves the field as it was.
-                    If selCompanyName <> "" Then txtCompany.Text = selCompanyName + ", " + selCompanyDir
+                    If selCompanyCode <> "" Then txtCompany.Text = selCompanyCode + ", " + selCompanyName
 
                 Case "200"
-                    Dim selCompanyDir As String = ""
                     Dim selCompanyName As String = ""
+                    Dim selCompanyCode As String = ""
                     Dim selver As String = ""
                     Me.Hide()
                     Dim init As Boolean = False
-                    Globals.acc.ShowCompanySelection(selCompanyDir, selCompanyName, selver, init)
+                    Globals.acc.ShowCompanySelection(selCompanyName, selCompanyCode, selver, init)
                     Me.Show()
                     ' A cancelled selection hands back no code and leaves the field as it was.
-                    If selCompanyName <> "" Then txtCompany.Text = selCompanyName + ", " + selCompanyDir
+                    If selCompanyCode <> "" Then txtCompany.Text = selCompanyCode + ", " + selCompanyName
             End Select
 
         Catch ex As Exception
