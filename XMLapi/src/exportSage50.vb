@@ -280,11 +280,11 @@ Public Class exportSage50
                             csvExport.appendLineData(oFields.Item("EXT_REF").Value)
                         Case "PpCalcMethod", "PlType"
                             Select Case CLng(oFields.Item("TYPE").Value)
-                                Case 80 '"P" price list 
+                                Case SageLine50stockPriceList.priceListType.priceList '"P" price list 
                                     csvExport.appendLineData("Price List")
-                                Case 83 '"S" scustomer special 
+                                Case SageLine50stockPriceList.priceListType.custSpecialPrice '"S" scustomer special 
                                     csvExport.appendLineData("Customer Special")
-                                Case 85 '"U" supplier price 
+                                Case SageLine50stockPriceList.priceListType.supplier '"U" supplier price 
                                     csvExport.appendLineData("Suplier Price")
                             End Select
                         Case "PpDiscType"
@@ -541,19 +541,19 @@ Public Class exportSage50
     ''' outstanding amount lets old transactions through.
     ''' </summary>
     Function applyCriteriaToAuditTrial(ByRef params As paramsClass, oHeaderData As Object, ACCOUNT_REF As String, transDate As Date, transTypeTxt As String, outstanding As Double) As Boolean
-        Dim whateverWeRead As Boolean = False
+        Dim passedCustomerCheck As Boolean = False
 
         If params.mustRelateToCustomerLists Then
             If Not customerWritten.ContainsKey(ACCOUNT_REF) Then Return False
             ' Passing the customer check skips the supplier check for this row.
-            whateverWeRead = True
+            passedCustomerCheck = True
         End If
 
         If params.mustRelatePriceList Then
             If (Not customerPriceListWritten.ContainsKey(ACCOUNT_REF)) Then Return False
         End If
 
-        If Not whateverWeRead Then
+        If Not passedCustomerCheck Then
             If params.mustRelateToSupplierLists Then
                 If Not supplierWritten.ContainsKey(ACCOUNT_REF) Then Return False
             End If
@@ -584,13 +584,13 @@ Public Class exportSage50
     Function applyCriteriaForPrices(ByRef params As paramsClass, oFields As Object, primaryKeyCode As String, DeleteFieldName As String, discType As Long) As Boolean
         If DeleteFieldName <> "" AndAlso oFields.Item(DeleteFieldName).value <> 0 Then Return False
         Select Case discType
-            Case 80 '"P" price list 
+            Case SageLine50stockPriceList.priceListType.priceList '"P" price list 
                 If (customerPriceListWritten.ContainsKey(primaryKeyCode)) Then Return True
 
-            Case 83 '"S" scustomer special 
+            Case SageLine50stockPriceList.priceListType.custSpecialPrice '"S" scustomer special 
 
                 If (customerWritten.ContainsKey(primaryKeyCode)) Then Return True
-            Case 85 '"U" supplier price 
+            Case SageLine50stockPriceList.priceListType.supplier '"U" supplier price 
 
                 If (supplierWritten.ContainsKey(primaryKeyCode)) Then Return True
         End Select
@@ -686,9 +686,9 @@ Public Class exportSage50
 
                 ' The outstanding amount is net plus tax minus paid, at 2 dp, e.g. 100 + 20 - 50 =
                 ' 70.
-                Dim locomv As Double = acc.functions.roundDp(oHeaderData.Fields.Item("Net_Amount").Value + oHeaderData.Fields.Item("Tax_Amount").Value - oHeaderData.Fields.Item("Amount_Paid").Value, 2)
+                Dim outstanding As Double = acc.functions.roundDp(oHeaderData.Fields.Item("Net_Amount").Value + oHeaderData.Fields.Item("Tax_Amount").Value - oHeaderData.Fields.Item("Amount_Paid").Value, 2)
 
-                If applyCriteriaToAuditTrial(params, oHeaderData, ACCOUNT_REF, POSTED_DATE, transTypeCode, locomv) Then
+                If applyCriteriaToAuditTrial(params, oHeaderData, ACCOUNT_REF, POSTED_DATE, transTypeCode, outstanding) Then
 
                     Dim transHistColumnsOneRec As String = ""
 
@@ -706,7 +706,7 @@ Public Class exportSage50
                             Case "transOutstanding"
                                 ' Any non-zero balance, including a negative one, counts as
                                 ' outstanding (1).
-                                If locomv = 0 Then
+                                If outstanding = 0 Then
                                     csvTransHist.appendLineData(0)
                                 Else
                                     csvTransHist.appendLineData(1)
@@ -714,7 +714,7 @@ Public Class exportSage50
                             Case "TYPE"
                                 csvTransHist.appendLineData(transTypeCode)
                             Case "outstanding"
-                                csvTransHist.appendLineData(locomv)
+                                csvTransHist.appendLineData(outstanding)
                             Case "recordNumber"
                                 Dim recnum As Long = oHeaderData.RecordNumber
                                 csvTransHist.appendLineData(recnum)
