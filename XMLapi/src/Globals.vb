@@ -3,7 +3,7 @@ Imports Sage200onlineLib
 
 ''' <summary>
 ''' The program's shared state: settings, the accounts objects, the helper Tools and the small
-''' routines every screen uses. Startup.Main fills the objects before main.ab runs.
+''' routines every screen uses. Startup.Main fills the objects before main.Start runs.
 ''' </summary>
 Module Globals
     Public Const FromEmail As String = "admin@vendor.example"
@@ -13,8 +13,8 @@ Module Globals
     Public settings As zSettings
     Public SystemSettings As SysSettings
     Public Status As StatusClass
-    Public acc As SageLine50                              ' made by main.ab for "50" only
-    Public sageOnLine As sage200online                    ' made by main.ab for "200STD" / "200EXT"
+    Public acc As SageLine50                              ' made by main.Start for "50" only
+    Public sageOnLine As sage200online                    ' made by main.Start for "200STD" / "200EXT"
     Public xmlObj As XMLobjClass
     Public mappings As MappingsClass
     Public fieldMappingInfo As Dictionary(Of String, fieldMappingInfoClass)
@@ -158,7 +158,7 @@ Module Globals
 End Module
 
 ''' <summary>
-''' The entry point: makes the shared objects, then main.ab loads the settings and shows the main
+''' The entry point: makes the shared objects, then main.Start loads the settings and shows the main
 ''' form.
 ''' </summary>
 Public Class Startup
@@ -179,6 +179,6 @@ Public Class Startup
         templateStructure = New zTemplateStructure
         sheetSettings = New sheetSettingsClass
         MainForm = New frmMain
-        XMLapi.main.ab()
+        XMLapi.main.Start()
     End Sub
 End Class

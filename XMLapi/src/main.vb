@@ -13,7 +13,7 @@ Module main
     Dim ImportLock As New Object
 
     <STAThread()>
-    Sub ab()
+    Sub Start()
         Dim frmThatsMe As New frmPleaseWait
         Dim ErrMessage As String = ""
 

@@ -4,7 +4,7 @@ Imports XMLapi
 Imports XMLapi.Globals
 
 ''' <summary>
-''' Sets the program up as Startup.Main and main.ab do for "50", without the forms: a fresh
+''' Sets the program up as Startup.Main and main.Start do for "50", without the forms: a fresh
 ''' program folder with a copy of the desktop accounts' demo company (stubs/SageDataObject), the
 ''' settings files in Settings and the IN folder with its sub-folders.
 ''' </summary>
