@@ -138,11 +138,11 @@ Err1:
     End Function
 
     ''' <summary>
-    ''' Sends each local file in remoteFolder that matches FileFilter to the server. FileCount is
+    ''' Sends each local file in localFolder that matches FileFilter to the server. FileCount is
     ''' added to, not reset, so the caller's value accumulates across calls.
     ''' </summary>
-    Public Function SFTPUploadAllFiles(hostname As String, UserName As String, Password As String, remoteFolder As String, FileFilter As String, Port As String, ByRef StatusOrErrorTxt As String, ByRef FileCount As Long, onTest As Boolean)
-        LastErrorPosition = "coreSFTPUploadAllFiles Folder 1: " & remoteFolder
+    Public Function SFTPUploadAllFiles(hostname As String, UserName As String, Password As String, localFolder As String, FileFilter As String, Port As String, ByRef StatusOrErrorTxt As String, ByRef FileCount As Long, onTest As Boolean)
+        LastErrorPosition = "coreSFTPUploadAllFiles Folder 1: " & localFolder
 
         Dim sftp As Chilkat.SFtp
         sftp = New Chilkat.SFtp()
@@ -173,7 +173,7 @@ Err1:
             Exit Function
         End If
 
-        LastErrorPosition = "coreSFTPUploadAllFiles Folder 2: " & remoteFolder
+        LastErrorPosition = "coreSFTPUploadAllFiles Folder 2: " & localFolder
         ' After authenticating, the SFTP subsystem must be initialized:
         success = sftp.InitializeSftp()
         If (success <> True) Then
@@ -183,7 +183,7 @@ Err1:
 
         On Error GoTo Err1
 
-        Dim Filename = remoteFolder & "\" & FileFilter
+        Dim Filename = localFolder & "\" & FileFilter
 
         Dim CusFile As String
         Dim CusFileSize As Long
@@ -198,7 +198,7 @@ Err1:
             fileCount2 += 1
         Loop
 
-        LastErrorPosition = "coreSFTPUploadAllFiles Folder 3: " & remoteFolder
+        LastErrorPosition = "coreSFTPUploadAllFiles Folder 3: " & localFolder
         CusFile = Dir(Filename, 0)
 
         Dim home As String
@@ -206,11 +206,11 @@ Err1:
         home = sftp.RealPath(".", "")
 
         Do While CusFile > ""
-            CusFileSize = My.Computer.FileSystem.GetFileInfo(remoteFolder & "\" & CusFile).Length
+            CusFileSize = My.Computer.FileSystem.GetFileInfo(localFolder & "\" & CusFile).Length
 
             ' Upload from the local file to the SSH server.
             Dim localFilePath As String
-            localFilePath = remoteFolder & "\" & CusFile
+            localFilePath = localFolder & "\" & CusFile
             Dim serverFilePath As String
 
             serverFilePath = home & "/in/" & CusFile
@@ -218,7 +218,7 @@ Err1:
             ' Open a file on the server...
             Dim handle As String
 
-            LastErrorPosition = "coreSFTPUploadAllFiles Folder 10: " & remoteFolder & " " & CusFile
+            LastErrorPosition = "coreSFTPUploadAllFiles Folder 10: " & localFolder & " " & CusFile
             ' createTruncate replaces any server file with the same name.
             handle = sftp.OpenFile(serverFilePath, "writeOnly", "createTruncate")
             If handle = Nothing Then
@@ -245,7 +245,7 @@ Err1:
             FileCount += 1
             CusFile = Dir()
         Loop
-        LastErrorPosition = "coreSFTPUploadAllFiles Folder DONE: " & remoteFolder
+        LastErrorPosition = "coreSFTPUploadAllFiles Folder DONE: " & localFolder
         sftp.Disconnect()
         ' i starts at 1, so three uploaded files leave i at 4 and report 3.
         StatusOrErrorTxt = "SFTP upload " & i - 1 & " files DONE"
@@ -304,8 +304,8 @@ Err1:
 
     End Function
 
-    Public Function SFTPUploadAllFilesSSH(hostname As String, UserName As String, Password As String, remoteFolder As String, FileFilter As String, Port As String, ByRef StatusOrErrorTxt As String, ByRef FileCount As Long, onTest As Boolean)
-        LastErrorPosition = "coreSFTPUploadAllFiles Folder 1: " & remoteFolder
+    Public Function SFTPUploadAllFilesSSH(hostname As String, UserName As String, Password As String, localFolder As String, FileFilter As String, Port As String, ByRef StatusOrErrorTxt As String, ByRef FileCount As Long, onTest As Boolean)
+        LastErrorPosition = "coreSFTPUploadAllFiles Folder 1: " & localFolder
 
         Dim ftp2 As New Chilkat.Ftp2
 
@@ -342,7 +342,7 @@ Err1:
 
         On Error GoTo Err1
 
-        Dim Filename = remoteFolder & "\" & FileFilter
+        Dim Filename = localFolder & "\" & FileFilter
 
         Dim CusFile As String
         Dim CusFileSize As Long
@@ -355,17 +355,17 @@ Err1:
             fileCount2 += 1
         Loop
 
-        LastErrorPosition = "coreSFTPUploadAllFiles Folder 3: " & remoteFolder
+        LastErrorPosition = "coreSFTPUploadAllFiles Folder 3: " & localFolder
         CusFile = Dir(Filename, 0)
 
         ' Advances FileCount and i once for each matching local file.
         Do While CusFile <> ""
-            CusFileSize = My.Computer.FileSystem.GetFileInfo(remoteFolder & "\" & CusFile).Length
+            CusFileSize = My.Computer.FileSystem.GetFileInfo(localFolder & "\" & CusFile).Length
             i += 1
             FileCount += 1
             CusFile = Dir()
         Loop
-        LastErrorPosition = "coreSFTPUploadAllFiles Folder DONE: " & remoteFolder
+        LastErrorPosition = "coreSFTPUploadAllFiles Folder DONE: " & localFolder
         ftp2.Disconnect()
         StatusOrErrorTxt = "SFTP upload " & i - 1 & " files DONE"
 
