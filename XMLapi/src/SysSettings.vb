@@ -2,10 +2,7 @@ Imports System.Xml
 Imports System.Xml.XPath
 
 
-Imports Globals.Logging
 Imports XMLapi.zzText
-Imports Globals.XMLblocks
-Imports Globals.Tools.XML_
 Imports System.IO
 
 Public Class SysSettings : Inherits xmlSettingsClass
