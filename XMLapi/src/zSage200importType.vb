@@ -1,14 +1,4 @@
-Imports Sage.ObjectStore
-Imports Sage.Accounting.Common
-Imports Sage.Accounting.Commercials
-Imports Sage.Accounting.People
-Imports Sage.Accounting.ProjectCosting
-Imports Sage.Accounting.TimesheetAndExpenses
-Imports Sage.Accounting.PersistentObjects
-Imports Sage.Manufacturing.BusinessObjects
 Imports System.Data.SqlClient
-Imports Sage.Accounting.Financials
-Imports Sage.Accounting.Contracts.TimesheetsAndExpenses
 
 ''' <summary>
 ''' Members have no explicit values, so each takes its position counting from 0: Sage200nom is 0
