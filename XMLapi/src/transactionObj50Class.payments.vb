@@ -1,14 +1,5 @@
-Imports Sage.Accounting.SystemManager
-Imports Sage.Accounting.NominalLedger
-Imports Sage.Accounting.SSS
-Imports Sage.Accounting.StockAndServices
-Imports Sage.Accounting.Common
-Imports Sage.Accounting.AccountsTransaction
-Imports Sage.Accounting.Banking
 Imports System.Diagnostics
 Imports System
-Imports Sage.Accounting.Utilities
-Imports Sage.Accounting.SmallBusiness
 
 Partial Public Class transactionObj50Class
     Inherits XMLapi.asage50BaseObjClass
