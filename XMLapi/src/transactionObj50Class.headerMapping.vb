@@ -1,8 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports System.Text
 Imports Chilkat
-Imports XMLapi.XmlNode
-Imports XMLapi.XMLHandler
 
 Partial Public Class transactionObj50Class
     Inherits asage50BaseObjClass
