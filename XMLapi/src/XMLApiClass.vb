@@ -1,5 +1,4 @@
 Option Explicit On
-Imports ChilkatDotNet45
 Imports System.Data.Odbc
 Imports Microsoft.VisualBasic
 Imports Sage200onlineLib
