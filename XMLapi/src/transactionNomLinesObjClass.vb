@@ -1,6 +1,3 @@
-Imports Sage.Accounting.SDOEngine
-Imports Sage.Accounting.Common
-Imports Sage.Accounting.Nominal
 Imports System.data
 Imports System.Data.OleDb
 Imports System.Xml
