@@ -174,7 +174,7 @@ Partial Public Class transactionObj50Class
         ' CURRENCY 2, and the exchange rate is set with it.
         If ImportTransHeader.THCurrancy > 1 Then
             oTransactionPost.Header("CURRENCY").Value = CInt(ImportTransHeader.THCurrancy - 1) 'in range 0 to 179
-            oTransactionPost.Header("FOREIGN_RATE").Value = CDbl(ImportTransHeader.THExchangeRate)
+            oTransactionPost.Header("FOREIGN_RATE").Value = ImportTransHeader.THExchangeRate
         End If
 
         LastErrorPosition2 = "PostBankPaymentTransaction stage 30"
@@ -198,15 +198,15 @@ Partial Public Class transactionObj50Class
                 If ImportTransHeader.THCurrancy > 1 Then     'try to use foreign as we have a foreign currency
                     ' TLPayAmt is gross, so net is gross less tax. For example, 120 with 20 tax
                     ' gives a net of 100.
-                    oTransactionPostLine.Fields("FOREIGN_NET_AMOUNT").Value = CDbl(.TLPayAmt - .TAX_AMOUNT)      'NET Value - VAT
-                    oTransactionPostLine.Fields("FOREIGN_TAX_AMOUNT").Value = CDbl(.TAX_AMOUNT)       'VAT Value
+                    oTransactionPostLine.Fields("FOREIGN_NET_AMOUNT").Value = .TLPayAmt - .TAX_AMOUNT      'NET Value - VAT
+                    oTransactionPostLine.Fields("FOREIGN_TAX_AMOUNT").Value = .TAX_AMOUNT       'VAT Value
                     oTransactionPostLine.Fields("TAX_CODE").Value = CInt(TaxCode)  ' vatcode
                 Else
                     'Use the Net_amount as a default.
                     LastErrorPosition2 = "PostBankPaymentTransaction stage 40"
                     oTransactionPostLine.Fields("TAX_CODE").Value = .TAX_CODE
-                    oTransactionPostLine.Fields("NET_AMOUNT").Value = CDbl(.TLPayAmt - .TAX_AMOUNT)   'NET Value - VAT
-                    oTransactionPostLine.Fields("TAX_AMOUNT").Value = CDbl(.TAX_AMOUNT)     'VAT Value
+                    oTransactionPostLine.Fields("NET_AMOUNT").Value = .TLPayAmt - .TAX_AMOUNT   'NET Value - VAT
+                    oTransactionPostLine.Fields("TAX_AMOUNT").Value = .TAX_AMOUNT     'VAT Value
                 End If
 
                 oTransactionPostLine.Fields("DATE").Value = curDate
