@@ -293,7 +293,7 @@ Partial Public Class transactionObj50Class
     Private Sub setCurrency(oPost As Object)
         If ImportTransHeader.THCurrancy > 1 Then
             oPost.Header("CURRENCY").Value = CInt(ImportTransHeader.THCurrancy - 1) ' in range 0 to 179
-            oPost.Header("FOREIGN_RATE").Value = CDbl(ImportTransHeader.THExchangeRate)
+            oPost.Header("FOREIGN_RATE").Value = ImportTransHeader.THExchangeRate
         End If
     End Sub
 End Class
