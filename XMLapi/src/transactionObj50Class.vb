@@ -733,8 +733,7 @@ SkipPreTaxDiscountsAndSetTax:
             ' 5.1. A zero rate gives zero tax.
             TaxRate = acc.vat.GetVARRate(line.TAX_CODE)
             If TaxRate <> 0 Then TaxRate = TaxRate / 100.0
-            Dim tmpLineNet As Double = line.NetAfterDiscount
-            line.TAX_AMOUNT = TaxRate * tmpLineNet
+            line.TAX_AMOUNT = TaxRate * line.NetAfterDiscount
 
             templateStructure.RowCurrent_SetCellValueByTagID(37, line.TAX_AMOUNT)
         End If
