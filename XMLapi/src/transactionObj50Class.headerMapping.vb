@@ -181,8 +181,7 @@ Partial Public Class transactionObj50Class
 
                     If DoesFieldValueNeedUpdating("THCarrNomCode", status, False) Then
                         .THCarrNomCode = GetLastValue(False)
-                        Dim a As String = acc.gl.GetName(.THCarrNomCode)
-                        If a = "#INVALID" Then
+                        If acc.gl.GetName(.THCarrNomCode) = "#INVALID" Then
                             status.LogAndRecordErrorMessage("THCarrNomCode:" & errorstr & " in Header", "")
                         End If
                     Else
