@@ -14,7 +14,6 @@ Public Class Sage200Import_TransReciptsMatcher
     ''' <returns>true if successful - false if error reading data</returns>
     ''' <remarks></remarks>
     Function GetOutStandingBills(Optional AccountCode As String = "") As Boolean
-        Dim retBool As Boolean = False
         ' The list is emptied before reading, so each call replaces the previous result rather
         ' than adding to it. Clear also stamps dateLastRead.
         outStandingTrans.Clear()
@@ -152,9 +151,7 @@ Public Class Sage200Import_TransReciptsMatcher
         End If
 
         ' Returns True whenever the loop ends, including after a stop request.
-        retBool = True
-
-        Return retBool
+        Return True
     End Function
     ''' <summary>
     ''' Open items keyed and sorted as built in GetOutStandingBills, plus the match mode and
