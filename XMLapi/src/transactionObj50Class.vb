@@ -339,18 +339,18 @@ Err:
                 .UNIT_PRICE = line.GetLastValue()
                 TLUnitPriceMapped = True
 
-                Dim ThrowErrorForZeroUnitPrice As Boolean = True
+                Dim ThrowErrorForNegativeValue As Boolean = True
                 ' The error below fires on a negative price, not a zero one. Negative prices are
                 ' accepted only when the header allows negative values, and they mark the line
                 ' with MakeNegativeLine.
                 If ImportTransHeader.Flg_allowNegativeValues = True Then
-                    ThrowErrorForZeroUnitPrice = False
+                    ThrowErrorForNegativeValue = False
                     If .UNIT_PRICE < 0.0 Then
                         .MakeNegativeLine = True
                     End If
                 End If
 
-                If ThrowErrorForZeroUnitPrice = True Then
+                If ThrowErrorForNegativeValue = True Then
                     If .UNIT_PRICE < 0.0 Then
                         Status.LogAndRecordErrorMessage("Unit Price value cannot be negative in line " + CStr(LineCount))
                     End If
@@ -361,15 +361,15 @@ Err:
             If line.DoesFieldValueNeedUpdating("TLTotIncluOfTax", Status) Then
                 .TLTotIncluOfTax = line.GetLastValue()
 
-                Dim ThrowErrorForZeroUnitPrice As Boolean = True
+                Dim ThrowErrorForNegativeValue As Boolean = True
                 If ImportTransHeader.Flg_allowNegativeValues = True Then
-                    ThrowErrorForZeroUnitPrice = False
+                    ThrowErrorForNegativeValue = False
                     If .TLTotIncluOfTax < 0.0 Then
                         .MakeNegativeLine = True
                     End If
                 End If
 
-                If ThrowErrorForZeroUnitPrice = True Then
+                If ThrowErrorForNegativeValue = True Then
                     If .TLTotIncluOfTax < 0.0 Then
                         Status.LogAndRecordErrorMessage("Inclusive Of Tax value cannot be negative in line " + CStr(LineCount))
                     End If
