@@ -317,8 +317,7 @@ Public Class asage50BaseObjClass
                     ' products get nothing in that case.
                     If AddingNewRecord Then
                         If tag.DefaultValue <> "" Then
-                            Dim text As String = runningLoc & " : Set default value " & tag.PostransName & " = " & tag.DefaultValue
-                            Globals.setLastPos(text, "X")
+                            Globals.setLastPos(runningLoc & " : Set default value " & tag.PostransName & " = " & tag.DefaultValue, "X")
                             Select Case tag.DataTypeID
 
                                 Case 2, 10 ' date
@@ -725,8 +724,7 @@ exit_dataErrorText:
                                 End If
                             End If
                             If tag.DefaultValue <> "" Then
-                                Dim text As String = runningLoc & " : Set default value " & tag.PostransName & " = " & tag.DefaultValue
-                                Globals.setLastPos(text, "X")
+                                Globals.setLastPos(runningLoc & " : Set default value " & tag.PostransName & " = " & tag.DefaultValue, "X")
                                 acc.job.SetFieldByName(oProject, tag.SQLName, tag.DefaultValue)
 
                             End If
