@@ -18,7 +18,7 @@ Public Class Sage200Import_TransReciptsMatcher
         ' than adding to it. Clear also stamps dateLastRead.
         outStandingTrans.Clear()
 
-        Dim trfp As String = ""
+        Dim userFieldName As String = ""
         Dim cp As Int64 = 0
         Dim custName As String = ""
         Dim custRef As String = ""
@@ -102,9 +102,9 @@ Public Class Sage200Import_TransReciptsMatcher
                     ti.TransDate = item.InstrumentDate
                     ti.URN = item.URN
                     ti.SLPostedCustomerTranID = item.SLPostedCustomerTranDbKey
-                    If trfp <> "" Then
-                        LastErrorPosition2 = "Reading user field '" & trfp & "' in table SLPostedCustomerTran"
-                        ti.userDef = item.Fields(trfp).Value
+                    If userFieldName <> "" Then
+                        LastErrorPosition2 = "Reading user field '" & userFieldName & "' in table SLPostedCustomerTran"
+                        ti.userDef = item.Fields(userFieldName).Value
                     End If
 
                     Dim typeStr As String
@@ -125,9 +125,9 @@ Public Class Sage200Import_TransReciptsMatcher
                     End Select
                     ti.EntryType = typeStr
                     'https://www.sagetraininghelp.co.uk/Training/SageStepByStepGuides/field4722_1(291).aspx
-                    If trfp <> "" Then
-                        LastErrorPosition2 = "Trying to read user defines '" & trfp & "' in table SLPostedCustomerTran"
-                        ti.userDef = item.Fields(trfp).ToString
+                    If userFieldName <> "" Then
+                        LastErrorPosition2 = "Trying to read user defines '" & userFieldName & "' in table SLPostedCustomerTran"
+                        ti.userDef = item.Fields(userFieldName).ToString
                     End If
                     ' SortedList.Add throws on a duplicate key; the recCount suffix keeps keys
                     ' distinct within one read.
