@@ -501,7 +501,7 @@ Again:
         Dim firstCode As String = ""
 
         Dim lenTy As Integer = Len(TyedSoFar)
-        Dim TtTU As String = UCase(TyedSoFar)
+        Dim TyedSoFarUc As String = UCase(TyedSoFar)
 
         For Each kvp As KeyValuePair(Of String, SageLine50jobSearchRec) In JobList
             Dim acCode2 As String = ""
@@ -510,13 +510,13 @@ Again:
             If lookupByNameToo Then
                 ' With name search on, a job also matches when its name contains the text
                 ' anywhere, compared without case.
-                If Left(kvp.Key, lenTy) = TtTU Or InStr(acDesc, TtTU, CompareMethod.Text) > 0 Then
+                If Left(kvp.Key, lenTy) = TyedSoFarUc Or InStr(acDesc, TyedSoFarUc, CompareMethod.Text) > 0 Then
                     match = True
                 End If
             Else
                 ' The typed text was uppercased above, so this matches only references whose
                 ' leading characters equal that uppercase text.
-                If Left(kvp.Key, lenTy) = TtTU Then
+                If Left(kvp.Key, lenTy) = TyedSoFarUc Then
                     match = True
                 End If
             End If
