@@ -365,14 +365,14 @@ Public Class SageLine50job
         Public Overrides Sub LoadRecsIfNeedBe()
             If listRead Then Return
 
-            Dim itms As Object = ows.CreateProjectStatus
-            Dim ooItem As Object = ows.CreateProjectStatuses
+            Dim status As Object = ows.CreateProjectStatus
+            Dim statuses As Object = ows.CreateProjectStatuses
             Dim acDesc As String = ""
             Dim i As Long = 1
             Dim acRef As String = ""
 
-            For Each itms In ooItem
-                acRef = itms.Reference : acDesc = itms.Name
+            For Each status In statuses
+                acRef = status.Reference : acDesc = status.Name
                 ' Entries with an empty name are left out of the pick list.
                 If acDesc <> "" Then
                     recList.Add(acRef, acDesc)
@@ -397,14 +397,14 @@ Public Class SageLine50job
         Public Overrides Sub LoadRecsIfNeedBe()
             If listRead Then Return
 
-            Dim itms As Object = ows.CreateProjectCostCode
-            Dim ooItem As Object = ows.CreateProjectCostCodes
+            Dim costCode As Object = ows.CreateProjectCostCode
+            Dim costCodes As Object = ows.CreateProjectCostCodes
             Dim acDesc As String = ""
             Dim i As Long = 1
             Dim acRef As String = ""
 
-            For Each itms In ooItem
-                acRef = itms.Reference : acDesc = itms.Description
+            For Each costCode In costCodes
+                acRef = costCode.Reference : acDesc = costCode.Description
                 ' Cost codes are keyed by reference and shown by their Description. Entries with
                 ' an empty description are skipped.
                 If acDesc <> "" Then
@@ -426,14 +426,14 @@ Public Class SageLine50job
         Public Overrides Sub LoadRecsIfNeedBe()
             If listRead Then Return
 
-            Dim itms As Object = ows.CreateProjectResource
-            Dim ooItem As Object = ows.CreateProjectResources
+            Dim resource As Object = ows.CreateProjectResource
+            Dim resources As Object = ows.CreateProjectResources
             Dim acDesc As String = ""
             Dim i As Long = 1
             Dim acRef As String = ""
 
-            For Each itms In ooItem
-                acRef = itms.Reference : acDesc = itms.Name
+            For Each resource In resources
+                acRef = resource.Reference : acDesc = resource.Name
                 If acDesc <> "" Then
                     recList.Add(acRef, acDesc)
                 End If
@@ -454,14 +454,14 @@ Public Class SageLine50job
         Public Overrides Sub LoadRecsIfNeedBe()
             If listRead Then Return
 
-            Dim itms As Object = ows.CreateProjectResource
-            Dim ooItem As Object = ows.CreateProjectResources
+            Dim resource As Object = ows.CreateProjectResource
+            Dim resources As Object = ows.CreateProjectResources
             Dim acDesc As String = ""
             Dim i As Long = 1
             Dim acRef As String = ""
 
-            For Each itms In ooItem
-                acRef = itms.Reference : acDesc = itms.Name
+            For Each resource In resources
+                acRef = resource.Reference : acDesc = resource.Name
                 If acDesc <> "" Then
                     recList.Add(acRef, acDesc)
                 End If
