@@ -494,7 +494,7 @@ Again:
 
         Dim iList As New frmDisplayList2Col
         iList.ListViewBox.Items.Clear()
-        Dim iii As ListViewItem
+        Dim itm As ListViewItem
         Dim acCode As String = ""
         Dim acDesc As String = ""
         Dim FoundCount As Long = 0
@@ -523,11 +523,11 @@ Again:
 
             If match Then
                 If FoundCount = 0 Then firstCode = kvp.Key
-                iii = New ListViewItem
-                iii.Text = kvp.Key
-                iii.SubItems.Add(acDesc)
-                If FoundCount = 0 Then iii.Selected = True
-                iList.ListViewBox.Items.Add(iii)
+                itm = New ListViewItem
+                itm.Text = kvp.Key
+                itm.SubItems.Add(acDesc)
+                If FoundCount = 0 Then itm.Selected = True
+                iList.ListViewBox.Items.Add(itm)
                 FoundCount = FoundCount + 1
             End If
 
