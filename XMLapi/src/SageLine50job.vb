@@ -1,8 +1,3 @@
-Imports Sage.Accounting.Project
-Imports Sage.Accounting.SystemManager
-Imports Sage.Accounting.Purchase
-Imports Sage.Accounting.Stock
-
 Public Class SageLine50job
 
     Dim ows As Object
