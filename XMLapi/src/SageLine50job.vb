@@ -95,8 +95,7 @@ Public Class SageLine50job
     Private Sub GetRecordAndDumpToFilebyCode(ByVal compare As ComparisonClass, ByVal Code As String, ByVal No As Long)
         Dim oProject As Object          'Create object with sage, if get rec then return object/array
         oProject = ows.CreateProject
-        Dim res As Boolean = oProject.Load(Code)
-        If res Then
+        If oProject.Load(Code) Then
             ' The heading row names the columns for the first record. The second record adds only
             ' its code as the heading of its own column.
             If No = 1 Then
@@ -126,8 +125,7 @@ Public Class SageLine50job
         End If
         Dim oProject As Object          'Create object with sage, if get rec then return object/array
         oProject = ows.CreateProject
-        Dim res As Boolean = oProject.Load(JobCode)
-        If res Then
+        If oProject.Load(JobCode) Then
             ret = True
         End If
         oProject = Nothing
@@ -143,8 +141,7 @@ Public Class SageLine50job
         If JobCode = "" Then Return ret
         Dim oProject As Object          'Create object with sage, if get rec then return object/array
         oProject = ows.CreateProject
-        Dim res As Boolean = oProject.Load(JobCode)
-        If res Then
+        If oProject.Load(JobCode) Then
             With rec
                 ' The trimmed value is stored into a Long field.
                 .ProjectID = Trim(oProject.ProjectID)
@@ -166,8 +163,7 @@ Public Class SageLine50job
         If Code = "" Then Return ret
         Dim oProject As Object          'Create object with sage, if get rec then return object/array
         oProject = ows.CreateProject
-        Dim res As Boolean = oProject.Load(Code)
-        If res Then
+        If oProject.Load(Code) Then
             With rec
                 ret = Trim(oProject.Name)
             End With
@@ -349,8 +345,7 @@ Public Class SageLine50job
 
             Dim oObj As Object          'Create object with sage, if get rec then return object/array
             oObj = ows.CreateProjectStatus
-            Dim res As Boolean = oObj.Load(StatusCode)
-            If res Then
+            If oObj.Load(StatusCode) Then
                 ret = oObj
             End If
             oObj = Nothing
