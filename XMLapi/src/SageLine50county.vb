@@ -80,8 +80,7 @@ Public Class SageLine50county
         If Code = "" Then Exit Function
 
         Dim n As Object = ows.CreateCountry
-        Dim k = n.Load(Code)
-        If k Then c = n
+        If n.Load(Code) Then c = n
         n = Nothing
         Return c
     End Function
