@@ -1,4 +1,3 @@
-Imports Sage
 Public Class SageLine50Print
     Public Enum printType
         SalesOrder = 0
