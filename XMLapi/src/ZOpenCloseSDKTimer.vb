@@ -1,5 +1,3 @@
-Imports Globals
-
 ''' <summary>
 ''' Keeps one company open at a time and closes it after about six idle tocks. OpenToolkit and
 ''' ToolkitInUse reset the idle count.
