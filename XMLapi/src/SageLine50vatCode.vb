@@ -171,11 +171,11 @@ Public Class SageLine50vatCode
 
     Public Function SearchForTyedSoFar(LookupInFilterRow As Boolean, TyedSoFar As String, WindowTitle As String, Optional ByVal andReturnCommaName As Boolean = False, Optional ByVal filterECVAT As Boolean = False, Optional ByVal returnForPurchase As Boolean = False) As String
         SearchForTyedSoFar = ""
-        Dim ListOpazbySearchString As Boolean = False
-        Dim onlyOnepossible As Boolean = False
-        settings.ShouldDoAFullNameSearch(TyedSoFar, ListOpazbySearchString, onlyOnepossible)
+        Dim IncludeAll As Boolean = False
+        Dim DoNameSearch As Boolean = False
+        settings.ShouldDoAFullNameSearch(TyedSoFar, IncludeAll, DoNameSearch)
 
-        If (TyedSoFar = "") And (ListOpazbySearchString = False) Then Exit Function ' nothing typed so nothing to look for
+        If (TyedSoFar = "") And (IncludeAll = False) Then Exit Function ' nothing typed so nothing to look for
 
         Dim frm As frmDisplayList2Col
         Do
@@ -201,7 +201,7 @@ Public Class SageLine50vatCode
                 desc = kvp.Value.Description
 
                 ' In this mode every code is listed, whatever was typed.
-                If ListOpazbySearchString Then
+                If IncludeAll Then
                     shoudlList = True
                 Else
                     stageNam = kvp.Key
