@@ -18,11 +18,11 @@ Public Class SageLine50vatCode
         co.appendTitles("code,Description,ecSalesField,ecPurchasesField,taxRate")
         For Each it In vatList
             With it.Value
-                co.appendLineData(CStr(.Code))
-                co.appendLineData(CStr(.Description))
-                co.appendLineData(CBool(.ecSalesField))
-                co.appendLineData(CBool(.ecPurchasesField))
-                co.appendLineData(CDbl(.taxRate), 2)
+                co.appendLineData(.Code)
+                co.appendLineData(.Description)
+                co.appendLineData(.ecSalesField)
+                co.appendLineData(.ecPurchasesField)
+                co.appendLineData(.taxRate, 2)
                 co.finishedLine()
             End With
             ret = ret + 1
