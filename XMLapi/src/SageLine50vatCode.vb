@@ -76,12 +76,12 @@ Public Class SageLine50vatCode
             '"T99_Inuse"
             Dim nID = CStr(t)
             ' Each code's fields are named T<n>_..., for n from 0 to 99.
-            Dim ctrl As Long = ow.Fields.Item("T" + CStr(t) + "_Inuse").Value
+            Dim inUse As Long = ow.Fields.Item("T" + CStr(t) + "_Inuse").Value
             Dim NAME As String = ow.Fields.Item("T" + CStr(t) + "_Description").Value
 
             ' Code 9 is always loaded, even when not in use or without a description; every other
             ' code needs a nonzero in-use flag and a non-empty description.
-            If (ctrl And (NAME <> "")) Or (nID = "9") Then
+            If (inUse And (NAME <> "")) Or (nID = "9") Then
                 With nrec
                     .Code = nID
                     .Description = NAME
