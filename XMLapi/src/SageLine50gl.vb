@@ -137,13 +137,13 @@ Public Class SageLine50gl
                 ACCOUNT_REF = .Item("ACCOUNT_REF").Value
                 AccType = .Item("ACCOUNT_TYPE").Value
             End With
-            Dim glr As New SageLine50glRec
-            With glr
+            Dim rec As New SageLine50glRec
+            With rec
                 .Name = NAME
                 .Code = ACCOUNT_REF
                 .AccType = AccType
             End With
-            recList.Add(ACCOUNT_REF, glr)
+            recList.Add(ACCOUNT_REF, rec)
         Loop Until oService.MoveNext = False
 
         oService = Nothing
@@ -169,11 +169,11 @@ Public Class SageLine50gl
             With oService.Fields
                 NAME = .Item("NAME").Value
                 ACCOUNT_REF = .Item("ACCOUNT_REF").Value
-                Dim glr As SageLine50glRec = GetRecord(ACCOUNT_REF)
-                If Not IsNothing(glr) Then
+                Dim rec As SageLine50glRec = GetRecord(ACCOUNT_REF)
+                If Not IsNothing(rec) Then
                     ' Bank rows with no matching nominal code are skipped. For example, CURRENCY 0
                     ' becomes BankCurrency 1.
-                    glr.BankCurrency = .Item("CURRENCY").Value + 1
+                    rec.BankCurrency = .Item("CURRENCY").Value + 1
                 End If
             End With
         Loop Until oService.MoveNext = False
@@ -188,9 +188,9 @@ Public Class SageLine50gl
         LoadRecsIfNeedBe()
 
         If recList.ContainsKey(CurrencyNo) Then
-            Dim glr As SageLine50glRec = recList(CurrencyNo)
-            If Not IsNothing(glr) Then
-                strReturn = glr.RecordToText()
+            Dim rec As SageLine50glRec = recList(CurrencyNo)
+            If Not IsNothing(rec) Then
+                strReturn = rec.RecordToText()
             End If
         End If
 
