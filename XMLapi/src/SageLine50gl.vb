@@ -179,16 +179,16 @@ Public Class SageLine50gl
         Loop Until oService.MoveNext = False
         oService = Nothing
     End Sub
-    Public Function RecordToText(ByVal CurrencyNo As Long) As String
+    Public Function RecordToText(ByVal Code As Long) As String
         ' Returns "0" for 0 or an unknown number. The number is looked up as code text, so 1200 is
         ' looked up as "1200".
         Dim strReturn As String = 0
-        If CurrencyNo = 0 Then Return strReturn
+        If Code = 0 Then Return strReturn
 
         LoadRecsIfNeedBe()
 
-        If recList.ContainsKey(CurrencyNo) Then
-            Dim rec As SageLine50glRec = recList(CurrencyNo)
+        If recList.ContainsKey(Code) Then
+            Dim rec As SageLine50glRec = recList(Code)
             If Not IsNothing(rec) Then
                 strReturn = rec.RecordToText()
             End If
