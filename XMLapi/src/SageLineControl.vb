@@ -234,14 +234,14 @@ Public Class SageLine50department
 
     Dim dd As Object = ows.CreateObject("DepartmentData")
     Dim ShortName As String = ""
-    Dim CurrencyID As Long = 0
+    Dim DepartmentNumber As Long = 0
     Dim c As Integer = dd.Count
     For r As Integer = 1 To c
       dd.Read(r)
       ShortName = dd.Fields.Item("NAME").Value
       ' Keyed by the department NUMBER field, not by the row.
-      CurrencyID = dd.Fields.Item("NUMBER").Value
-      If ShortName <> "" Then recList.Add(CurrencyID, ShortName)
+      DepartmentNumber = dd.Fields.Item("NUMBER").Value
+      If ShortName <> "" Then recList.Add(DepartmentNumber, ShortName)
     Next r
     dd = Nothing
     listRead = True
