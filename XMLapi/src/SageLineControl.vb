@@ -44,15 +44,15 @@ Public Class SageLine50sundry
       Dim fd As Object = ows.CreateCharityFund
       Dim ShortName As String = ""
       Dim i As Long = 1
-      Dim cda As String = ""
+      Dim fundID As String = ""
 
       ' Fund slots 1 to 999 are probed. A slot whose Load fails is skipped, and entries are keyed
       ' by FUNDID, not by the slot number.
       For i = 1 To 999
         If fd.Load(i) Then
-          cda = fd.FUNDID
+          fundID = fd.FUNDID
           ShortName = fd.DESCRIPTION
-          If ShortName <> "" Then recList.Add(cda, ShortName)
+          If ShortName <> "" Then recList.Add(fundID, ShortName)
         End If
       Next
       fd = Nothing
