@@ -426,14 +426,12 @@ Public Class zsage50exceptionHandler
 
   Public Sub AddAllImport(ByVal exceptionID As String)
     If Not allowableAllImport.ContainsKey(exceptionID) Then
-      Dim e = New SageLine200excpt
-      allowableAllImport.Add(exceptionID, e)
+      allowableAllImport.Add(exceptionID, New SageLine200excpt)
     End If
   End Sub
   Public Sub AddThisImport(ByVal exceptionID As String)
     If Not allowableThisImport.ContainsKey(exceptionID) Then
-      Dim e = New SageLine200excpt
-      allowableThisImport.Add(exceptionID, e)
+      allowableThisImport.Add(exceptionID, New SageLine200excpt)
     End If
   End Sub
   ''' <summary>
