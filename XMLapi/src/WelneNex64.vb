@@ -135,10 +135,10 @@ Public Class WelneNex64
 
 		' Re-reads all three values so the result reflects what the registry now holds.
 		Dim testGuid As String = CStr(My.Computer.Registry.GetValue("HKEY_CLASSES_ROOT\Wow6432Node\CLSID\" & GUID, "AppID", "NOTSET"))
-		Dim appNname As String = CStr(My.Computer.Registry.GetValue("HKEY_CLASSES_ROOT\Wow6432Node\AppID\" & GUID, "DllSurrogate", "NOTSET"))
-		Dim appNamelocal As String = CStr(My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Classes\AppID\" & GUID, "", "NOTSET"))
+		Dim dllSurrogate As String = CStr(My.Computer.Registry.GetValue("HKEY_CLASSES_ROOT\Wow6432Node\AppID\" & GUID, "DllSurrogate", "NOTSET"))
+		Dim localAppID As String = CStr(My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Classes\AppID\" & GUID, "", "NOTSET"))
 
-		If testGuid = "NOTSET" Or appNname = "NOTSET" Or appNamelocal = "NOTSET" Or IsNothing(testGuid) Or IsNothing(appNname) Or IsNothing(appNamelocal) Then
+		If testGuid = "NOTSET" Or dllSurrogate = "NOTSET" Or localAppID = "NOTSET" Or IsNothing(testGuid) Or IsNothing(dllSurrogate) Or IsNothing(localAppID) Then
 			Dim part2 As Boolean = False
 
 			Return False
