@@ -84,13 +84,9 @@ Public Class WelneNex64
 
 	Public Function getCLSID(ByVal AppID As String) As String
 
-		Dim RetVal As String
-
 		' VB's = treats Nothing as "", so a missing key or value both read as unregistered to
 		' callers.
-		RetVal = CStr(My.Computer.Registry.GetValue("HKEY_CLASSES_ROOT\" & AppID & "\CLSID", "", ""))
-
-		Return RetVal
+		Return CStr(My.Computer.Registry.GetValue("HKEY_CLASSES_ROOT\" & AppID & "\CLSID", "", ""))
 
 	End Function
 
