@@ -38,22 +38,22 @@ Public Class ZOpenCloseSDKTimer
         MinuteCount = 0
     End Sub
 
-    Private Function OpenAccounts(OLDCode As String, ByRef ErrString As String, userName As String, password As String) As String
+    Private Function OpenAccounts(OLECode As String, ByRef ErrString As String, userName As String, password As String) As String
         Dim result As String
         Dim serviceLevel As Boolean = False ''20210108  sage200onlineLib.OpenDatabase in sage200 does not use this. for sage50 it is odd that we are using service level.
         Select Case settings.AccountsAppID
             Case "200STD", "200EXT"
                 '20210108  sage200onlineLib uses password and username
-                If Not sageOnLine.ChangeOrOpenCompany(OLDCode, False) Then   '20210106  change this to open the company - 20210601
+                If Not sageOnLine.ChangeOrOpenCompany(OLECode, False) Then   '20210106  change this to open the company - 20210601
                     result = "#INVALID"
-                    ErrString = "ERROR Company:" & OLDCode & " is invalid. Values are " & sageOnLine.GetCompanyCommaListToDisplay()
+                    ErrString = "ERROR Company:" & OLECode & " is invalid. Values are " & sageOnLine.GetCompanyCommaListToDisplay()
                 Else
                     result = sageOnLine.curDB.CompanyName
                 End If
             Case "50"
-                If Not acc.OpenDatabase(OLDCode, ErrString, serviceLevel, userName, password) Then
+                If Not acc.OpenDatabase(OLECode, ErrString, serviceLevel, userName, password) Then
                     result = "#INVALID"
-                    ErrString = "ERROR Company:" & OLDCode & " is invalid. Values are " & acc.GetCompanyCommaListToDisplay()
+                    ErrString = "ERROR Company:" & OLECode & " is invalid. Values are " & acc.GetCompanyCommaListToDisplay()
                 Else
                     result = acc.curDB.CompanyList_Name
                 End If
