@@ -738,8 +738,8 @@ Partial Public Class SageLine50
     SearchForTyedSoFar = ""
     If TyedSoFar = "" Then Exit Function   'prevent from showing whole database as user has typed nothing yet
     GetCompanyList(False, False)
-    Dim SelectStockRecord As New frmDisplayList2Col
-    SelectStockRecord.ListViewBox.Items.Clear()
+    Dim SelectCompanyRecord As New frmDisplayList2Col
+    SelectCompanyRecord.ListViewBox.Items.Clear()
     Dim itm As ListViewItem
     Dim c As String = ""
     Dim n As String = ""
@@ -761,7 +761,7 @@ Partial Public Class SageLine50
         End If
         itm.SubItems.Add(CompanyList_Name.Item(nloop))
 
-        SelectStockRecord.ListViewBox.Items.Add(itm)
+        SelectCompanyRecord.ListViewBox.Items.Add(itm)
         count = count + 1
       End If
     Next nloop
@@ -776,7 +776,7 @@ Partial Public Class SageLine50
 
     End If
 
-    With SelectStockRecord
+    With SelectCompanyRecord
       .Text = WindowTitle
       .ShowDialog()
       If .retOk Then
@@ -786,7 +786,7 @@ Partial Public Class SageLine50
         End If
       End If
     End With
-    SelectStockRecord = Nothing
+    SelectCompanyRecord = Nothing
     Return RetStr
   End Function
 
