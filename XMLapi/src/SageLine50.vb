@@ -254,11 +254,11 @@ Partial Public Class SageLine50
     Dim SageVerionNumber As Long = 0
     If My.Computer.FileSystem.FileExists(SetupDataPath) Then 'if v12
       ' Closing the BinaryReader also closes the underlying file stream.
-      Dim SetupDate As IO.BinaryReader = New IO.BinaryReader(New IO.StreamReader(SetupDataPath).BaseStream)
+      Dim SetupReader As IO.BinaryReader = New IO.BinaryReader(New IO.StreamReader(SetupDataPath).BaseStream)
       ' An empty file gives a zero-length array, so bte(0) throws.
-      Dim bte As Byte() = SetupDate.ReadBytes(1)
+      Dim bte As Byte() = SetupReader.ReadBytes(1)
       SageVerionNumber = bte(0)
-      SetupDate.Close()
+      SetupReader.Close()
 
     End If
     Return SageVerionNumber
