@@ -113,7 +113,7 @@ Public Class SageLine50layoutSearch
         Dim listBoxForm As New frmDisplayList2Col
         listBoxForm.ListViewBox.Items.Clear()
         Dim lastName As String = ""
-        Dim lastMac As String = ""
+        Dim firstHit As String = ""
         Dim iHits As Long = 0
         Dim Tlen = Len(TyedSoFar)
         Dim UcaseStringSearchedFor As String = UCase(TyedSoFar)
@@ -135,7 +135,7 @@ Public Class SageLine50layoutSearch
                 If isValid Then
                     If iHits = 0 Then
                         ' The first hit is kept for the single-hit case below.
-                        lastMac = kvpair.Key & "    |" & kvpair.Value.Path
+                        firstHit = kvpair.Key & "    |" & kvpair.Value.Path
                     End If
 
 
@@ -154,7 +154,7 @@ Public Class SageLine50layoutSearch
         ' A single hit is returned directly with no dialog. Several hits open the picker, and zero
         ' hits leave "".
         If iHits = 1 Then
-            SearchForTyedSoFar = lastMac
+            SearchForTyedSoFar = firstHit
         Else
             If iHits > 0 Then
                 listBoxForm.Text = windowTitle
