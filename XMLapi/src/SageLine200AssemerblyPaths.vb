@@ -34,9 +34,9 @@ Partial Public Class SageLine200AssemerblyPaths
         End If
 
         Dim installedPath As String = String.Empty
-        ' The install folder is read from the current user hive, despite the variable name.
-        Dim localMachine As RegistryKey = Registry.CurrentUser
-        Dim accountingKey As RegistryKey = localMachine.OpenSubKey(REG_PATH)
+        ' The install folder is read from the current user hive.
+        Dim currentUser As RegistryKey = Registry.CurrentUser
+        Dim accountingKey As RegistryKey = currentUser.OpenSubKey(REG_PATH)
         If accountingKey IsNot Nothing Then
             Dim result = accountingKey.GetValue(REGKEY_VALUE)
             If result IsNot Nothing Then
@@ -138,8 +138,8 @@ Partial Public Class SageLine200AssemerblyPaths
     ''' </summary>
     Private Shared Sub FindCore200()
         Dim installedPath As String = String.Empty
-        Dim localMachine As RegistryKey = Registry.CurrentUser
-        Dim accountingKey As RegistryKey = localMachine.OpenSubKey(REG_PATH)
+        Dim currentUser As RegistryKey = Registry.CurrentUser
+        Dim accountingKey As RegistryKey = currentUser.OpenSubKey(REG_PATH)
         If accountingKey IsNot Nothing Then
             Dim result = accountingKey.GetValue(REGKEY_VALUE)
             If result IsNot Nothing Then
