@@ -239,12 +239,12 @@ Public Class SageLine50gl
     ''' </summary>
     Public Function SearchForTyedSoFar(LookupInFilterRow As Boolean, TyedSoFar As String, WindowTitle As String, Optional ByVal andReturnCommaName As Boolean = False, Optional ByVal filterType As NominalType = NominalType.none) As String
         SearchForTyedSoFar = ""
-        Dim AllowNameSearching As Boolean = False
-        Dim AllowNumericSearch As Boolean = False
-        Globals.settings.ShouldDoAFullNameSearch(TyedSoFar, AllowNameSearching, AllowNumericSearch)
+        Dim IncludeAll As Boolean = False
+        Dim DoNameSearch As Boolean = False
+        Globals.settings.ShouldDoAFullNameSearch(TyedSoFar, IncludeAll, DoNameSearch)
         ' Settings decide whether blank input lists every account. Otherwise blank input returns
         ' at once.
-        If (TyedSoFar = "" And AllowNameSearching = False) Then Exit Function
+        If (TyedSoFar = "" And IncludeAll = False) Then Exit Function
 tryAgain:
         LoadRecsIfNeedBe()
 
@@ -271,7 +271,7 @@ tryAgain:
 
             If filterType > 0 Then
                 If filterType = keyIt.Value.AccType Then
-                    If AllowNameSearching Then
+                    If IncludeAll Then
                         lastRowResult = True
                     Else
                         ' The code prefix is compared with the upper-cased text. The name may
@@ -280,7 +280,7 @@ tryAgain:
                     End If
                 End If
             Else
-                If AllowNameSearching Then
+                If IncludeAll Then
                     lastRowResult = True
                 Else
                     If Left(keyIt.Key, chSize) = ucFilterText Or InStr(nam, ucFilterText, CompareMethod.Text) > 0 Then lastRowResult = True
