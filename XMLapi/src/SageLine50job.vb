@@ -469,13 +469,13 @@ Public Class SageLine50job
     Public Function SearchForTyedSoFar(ByVal LookupInFilterRow As Boolean, ByVal TyedSoFar As String, ByVal WindowTitle As String, Optional ByVal andReturnCommaName As Boolean = False) As String
         Dim ret As String = ""
 
-        Dim lookupInMiddleOfWords As Boolean = False
+        Dim IncludeAll As Boolean = False
         Dim lookupByNameToo As Boolean = False
-        settings.ShouldDoAFullNameSearch(TyedSoFar, lookupInMiddleOfWords, lookupByNameToo)
+        settings.ShouldDoAFullNameSearch(TyedSoFar, IncludeAll, lookupByNameToo)
 
-        ' Empty text goes on only when a middle-of-word search is on. Left(key, 0) is then "" for
+        ' Empty text goes on only when IncludeAll is set. Left(key, 0) is then "" for
         ' every key, so every job is listed.
-        If TyedSoFar = "" And lookupInMiddleOfWords = False Then
+        If TyedSoFar = "" And IncludeAll = False Then
             Return ""
         End If
 
