@@ -181,8 +181,8 @@ Public Class SageLine50stockPriceList
 
         SearchForTyedSoFar = ""
         Dim DoFullListLookup As Boolean = False
-        Dim DoDeliveryAddressLookup As Boolean = False
-        Call settings.ShouldDoAFullNameSearch(TyedSoFar, DoFullListLookup, DoDeliveryAddressLookup)
+        Dim DoNameSearch As Boolean = False
+        Call settings.ShouldDoAFullNameSearch(TyedSoFar, DoFullListLookup, DoNameSearch)
 
         ' Blank input returns "" unless the settings ask for the full list.
         If TyedSoFar = "" And DoFullListLookup = False Then Exit Function
