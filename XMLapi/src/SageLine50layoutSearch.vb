@@ -100,8 +100,8 @@ Public Class SageLine50layoutSearch
         SearchForTyedSoFar = ""
 
         Dim fullSearchOnAllFields As Boolean = False
-        Dim doNotShowWithNOcomment As Boolean = False
-        Globals.settings.ShouldDoAFullNameSearch(TyedSoFar, fullSearchOnAllFields, doNotShowWithNOcomment) '--this will manipulate the @TyedSoFar
+        Dim DoNameSearch As Boolean = False
+        Globals.settings.ShouldDoAFullNameSearch(TyedSoFar, fullSearchOnAllFields, DoNameSearch) '--this will manipulate the @TyedSoFar
 
         ' Empty text returns "" without loading or showing anything, unless a full search was
         ' requested.
