@@ -304,8 +304,8 @@ Public Class SageLine50_CommonSearch
                                      Optional ByVal andReturnCommaName As Boolean = False) As String
     SearchForTyedSoFar = ""
     Dim EveryThing As Boolean = False
-    Dim JustNumeric As Boolean = False
-    Globals.settings.ShouldDoAFullNameSearch(TyedSoFar, EveryThing, JustNumeric)
+    Dim DoNameSearch As Boolean = False
+    Globals.settings.ShouldDoAFullNameSearch(TyedSoFar, EveryThing, DoNameSearch)
     ' Empty typed text returns "" without loading anything, unless the settings ask for every
     ' entry.
     If TyedSoFar = "" And Not EveryThing Then
