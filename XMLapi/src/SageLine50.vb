@@ -254,11 +254,11 @@ Partial Public Class SageLine50
     Dim SageVerionNumber As Long = 0
     If My.Computer.FileSystem.FileExists(SetupDataPath) Then 'if v12
       ' Closing the BinaryReader also closes the underlying file stream.
-      Dim SetupDate As IO.BinaryReader = New IO.BinaryReader(New IO.StreamReader(SetupDataPath).BaseStream)
+      Dim SetupReader As IO.BinaryReader = New IO.BinaryReader(New IO.StreamReader(SetupDataPath).BaseStream)
       ' An empty file gives a zero-length array, so bte(0) throws.
-      Dim bte As Byte() = SetupDate.ReadBytes(1)
+      Dim bte As Byte() = SetupReader.ReadBytes(1)
       SageVerionNumber = bte(0)
-      SetupDate.Close()
+      SetupReader.Close()
 
     End If
     Return SageVerionNumber
@@ -738,8 +738,8 @@ Partial Public Class SageLine50
     SearchForTyedSoFar = ""
     If TyedSoFar = "" Then Exit Function   'prevent from showing whole database as user has typed nothing yet
     GetCompanyList(False, False)
-    Dim SelectStockRecord As New frmDisplayList2Col
-    SelectStockRecord.ListViewBox.Items.Clear()
+    Dim SelectCompanyRecord As New frmDisplayList2Col
+    SelectCompanyRecord.ListViewBox.Items.Clear()
     Dim itm As ListViewItem
     Dim c As String = ""
     Dim n As String = ""
@@ -761,7 +761,7 @@ Partial Public Class SageLine50
         End If
         itm.SubItems.Add(CompanyList_Name.Item(nloop))
 
-        SelectStockRecord.ListViewBox.Items.Add(itm)
+        SelectCompanyRecord.ListViewBox.Items.Add(itm)
         count = count + 1
       End If
     Next nloop
@@ -776,7 +776,7 @@ Partial Public Class SageLine50
 
     End If
 
-    With SelectStockRecord
+    With SelectCompanyRecord
       .Text = WindowTitle
       .ShowDialog()
       If .retOk Then
@@ -786,7 +786,7 @@ Partial Public Class SageLine50
         End If
       End If
     End With
-    SelectStockRecord = Nothing
+    SelectCompanyRecord = Nothing
     Return RetStr
   End Function
 

@@ -137,13 +137,13 @@ Public Class SageLine50gl
                 ACCOUNT_REF = .Item("ACCOUNT_REF").Value
                 AccType = .Item("ACCOUNT_TYPE").Value
             End With
-            Dim glr As New SageLine50glRec
-            With glr
+            Dim rec As New SageLine50glRec
+            With rec
                 .Name = NAME
                 .Code = ACCOUNT_REF
                 .AccType = AccType
             End With
-            recList.Add(ACCOUNT_REF, glr)
+            recList.Add(ACCOUNT_REF, rec)
         Loop Until oService.MoveNext = False
 
         oService = Nothing
@@ -169,28 +169,28 @@ Public Class SageLine50gl
             With oService.Fields
                 NAME = .Item("NAME").Value
                 ACCOUNT_REF = .Item("ACCOUNT_REF").Value
-                Dim glr As SageLine50glRec = GetRecord(ACCOUNT_REF)
-                If Not IsNothing(glr) Then
+                Dim rec As SageLine50glRec = GetRecord(ACCOUNT_REF)
+                If Not IsNothing(rec) Then
                     ' Bank rows with no matching nominal code are skipped. For example, CURRENCY 0
                     ' becomes BankCurrency 1.
-                    glr.BankCurrency = .Item("CURRENCY").Value + 1
+                    rec.BankCurrency = .Item("CURRENCY").Value + 1
                 End If
             End With
         Loop Until oService.MoveNext = False
         oService = Nothing
     End Sub
-    Public Function RecordToText(ByVal CurrencyNo As Long) As String
+    Public Function RecordToText(ByVal Code As Long) As String
         ' Returns "0" for 0 or an unknown number. The number is looked up as code text, so 1200 is
         ' looked up as "1200".
         Dim strReturn As String = 0
-        If CurrencyNo = 0 Then Return strReturn
+        If Code = 0 Then Return strReturn
 
         LoadRecsIfNeedBe()
 
-        If recList.ContainsKey(CurrencyNo) Then
-            Dim glr As SageLine50glRec = recList(CurrencyNo)
-            If Not IsNothing(glr) Then
-                strReturn = glr.RecordToText()
+        If recList.ContainsKey(Code) Then
+            Dim rec As SageLine50glRec = recList(Code)
+            If Not IsNothing(rec) Then
+                strReturn = rec.RecordToText()
             End If
         End If
 
@@ -239,12 +239,12 @@ Public Class SageLine50gl
     ''' </summary>
     Public Function SearchForTyedSoFar(LookupInFilterRow As Boolean, TyedSoFar As String, WindowTitle As String, Optional ByVal andReturnCommaName As Boolean = False, Optional ByVal filterType As NominalType = NominalType.none) As String
         SearchForTyedSoFar = ""
-        Dim AllowNameSearching As Boolean = False
-        Dim AllowNumericSearch As Boolean = False
-        Globals.settings.ShouldDoAFullNameSearch(TyedSoFar, AllowNameSearching, AllowNumericSearch)
+        Dim IncludeAll As Boolean = False
+        Dim DoNameSearch As Boolean = False
+        Globals.settings.ShouldDoAFullNameSearch(TyedSoFar, IncludeAll, DoNameSearch)
         ' Settings decide whether blank input lists every account. Otherwise blank input returns
         ' at once.
-        If (TyedSoFar = "" And AllowNameSearching = False) Then Exit Function
+        If (TyedSoFar = "" And IncludeAll = False) Then Exit Function
 tryAgain:
         LoadRecsIfNeedBe()
 
@@ -271,7 +271,7 @@ tryAgain:
 
             If filterType > 0 Then
                 If filterType = keyIt.Value.AccType Then
-                    If AllowNameSearching Then
+                    If IncludeAll Then
                         lastRowResult = True
                     Else
                         ' The code prefix is compared with the upper-cased text. The name may
@@ -280,7 +280,7 @@ tryAgain:
                     End If
                 End If
             Else
-                If AllowNameSearching Then
+                If IncludeAll Then
                     lastRowResult = True
                 Else
                     If Left(keyIt.Key, chSize) = ucFilterText Or InStr(nam, ucFilterText, CompareMethod.Text) > 0 Then lastRowResult = True

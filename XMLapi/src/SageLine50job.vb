@@ -1,8 +1,3 @@
-Imports Sage.Accounting.Project
-Imports Sage.Accounting.SystemManager
-Imports Sage.Accounting.Purchase
-Imports Sage.Accounting.Stock
-
 Public Class SageLine50job
 
     Dim ows As Object
@@ -100,8 +95,7 @@ Public Class SageLine50job
     Private Sub GetRecordAndDumpToFilebyCode(ByVal compare As ComparisonClass, ByVal Code As String, ByVal No As Long)
         Dim oProject As Object          'Create object with sage, if get rec then return object/array
         oProject = ows.CreateProject
-        Dim res As Boolean = oProject.Load(Code)
-        If res Then
+        If oProject.Load(Code) Then
             ' The heading row names the columns for the first record. The second record adds only
             ' its code as the heading of its own column.
             If No = 1 Then
@@ -131,8 +125,7 @@ Public Class SageLine50job
         End If
         Dim oProject As Object          'Create object with sage, if get rec then return object/array
         oProject = ows.CreateProject
-        Dim res As Boolean = oProject.Load(JobCode)
-        If res Then
+        If oProject.Load(JobCode) Then
             ret = True
         End If
         oProject = Nothing
@@ -148,8 +141,7 @@ Public Class SageLine50job
         If JobCode = "" Then Return ret
         Dim oProject As Object          'Create object with sage, if get rec then return object/array
         oProject = ows.CreateProject
-        Dim res As Boolean = oProject.Load(JobCode)
-        If res Then
+        If oProject.Load(JobCode) Then
             With rec
                 ' The trimmed value is stored into a Long field.
                 .ProjectID = Trim(oProject.ProjectID)
@@ -171,8 +163,7 @@ Public Class SageLine50job
         If Code = "" Then Return ret
         Dim oProject As Object          'Create object with sage, if get rec then return object/array
         oProject = ows.CreateProject
-        Dim res As Boolean = oProject.Load(Code)
-        If res Then
+        If oProject.Load(Code) Then
             With rec
                 ret = Trim(oProject.Name)
             End With
@@ -354,8 +345,7 @@ Public Class SageLine50job
 
             Dim oObj As Object          'Create object with sage, if get rec then return object/array
             oObj = ows.CreateProjectStatus
-            Dim res As Boolean = oObj.Load(StatusCode)
-            If res Then
+            If oObj.Load(StatusCode) Then
                 ret = oObj
             End If
             oObj = Nothing
@@ -365,14 +355,14 @@ Public Class SageLine50job
         Public Overrides Sub LoadRecsIfNeedBe()
             If listRead Then Return
 
-            Dim itms As Object = ows.CreateProjectStatus
-            Dim ooItem As Object = ows.CreateProjectStatuses
+            Dim status As Object = ows.CreateProjectStatus
+            Dim statuses As Object = ows.CreateProjectStatuses
             Dim acDesc As String = ""
             Dim i As Long = 1
             Dim acRef As String = ""
 
-            For Each itms In ooItem
-                acRef = itms.Reference : acDesc = itms.Name
+            For Each status In statuses
+                acRef = status.Reference : acDesc = status.Name
                 ' Entries with an empty name are left out of the pick list.
                 If acDesc <> "" Then
                     recList.Add(acRef, acDesc)
@@ -397,14 +387,14 @@ Public Class SageLine50job
         Public Overrides Sub LoadRecsIfNeedBe()
             If listRead Then Return
 
-            Dim itms As Object = ows.CreateProjectCostCode
-            Dim ooItem As Object = ows.CreateProjectCostCodes
+            Dim costCode As Object = ows.CreateProjectCostCode
+            Dim costCodes As Object = ows.CreateProjectCostCodes
             Dim acDesc As String = ""
             Dim i As Long = 1
             Dim acRef As String = ""
 
-            For Each itms In ooItem
-                acRef = itms.Reference : acDesc = itms.Description
+            For Each costCode In costCodes
+                acRef = costCode.Reference : acDesc = costCode.Description
                 ' Cost codes are keyed by reference and shown by their Description. Entries with
                 ' an empty description are skipped.
                 If acDesc <> "" Then
@@ -426,14 +416,14 @@ Public Class SageLine50job
         Public Overrides Sub LoadRecsIfNeedBe()
             If listRead Then Return
 
-            Dim itms As Object = ows.CreateProjectResource
-            Dim ooItem As Object = ows.CreateProjectResources
+            Dim resource As Object = ows.CreateProjectResource
+            Dim resources As Object = ows.CreateProjectResources
             Dim acDesc As String = ""
             Dim i As Long = 1
             Dim acRef As String = ""
 
-            For Each itms In ooItem
-                acRef = itms.Reference : acDesc = itms.Name
+            For Each resource In resources
+                acRef = resource.Reference : acDesc = resource.Name
                 If acDesc <> "" Then
                     recList.Add(acRef, acDesc)
                 End If
@@ -454,14 +444,14 @@ Public Class SageLine50job
         Public Overrides Sub LoadRecsIfNeedBe()
             If listRead Then Return
 
-            Dim itms As Object = ows.CreateProjectResource
-            Dim ooItem As Object = ows.CreateProjectResources
+            Dim resource As Object = ows.CreateProjectResource
+            Dim resources As Object = ows.CreateProjectResources
             Dim acDesc As String = ""
             Dim i As Long = 1
             Dim acRef As String = ""
 
-            For Each itms In ooItem
-                acRef = itms.Reference : acDesc = itms.Name
+            For Each resource In resources
+                acRef = resource.Reference : acDesc = resource.Name
                 If acDesc <> "" Then
                     recList.Add(acRef, acDesc)
                 End If
@@ -479,13 +469,13 @@ Public Class SageLine50job
     Public Function SearchForTyedSoFar(ByVal LookupInFilterRow As Boolean, ByVal TyedSoFar As String, ByVal WindowTitle As String, Optional ByVal andReturnCommaName As Boolean = False) As String
         Dim ret As String = ""
 
-        Dim lookupInMiddleOfWords As Boolean = False
+        Dim IncludeAll As Boolean = False
         Dim lookupByNameToo As Boolean = False
-        settings.ShouldDoAFullNameSearch(TyedSoFar, lookupInMiddleOfWords, lookupByNameToo)
+        settings.ShouldDoAFullNameSearch(TyedSoFar, IncludeAll, lookupByNameToo)
 
-        ' Empty text goes on only when a middle-of-word search is on. Left(key, 0) is then "" for
+        ' Empty text goes on only when IncludeAll is set. Left(key, 0) is then "" for
         ' every key, so every job is listed.
-        If TyedSoFar = "" And lookupInMiddleOfWords = False Then
+        If TyedSoFar = "" And IncludeAll = False Then
             Return ""
         End If
 
@@ -494,14 +484,14 @@ Again:
 
         Dim iList As New frmDisplayList2Col
         iList.ListViewBox.Items.Clear()
-        Dim iii As ListViewItem
+        Dim itm As ListViewItem
         Dim acCode As String = ""
         Dim acDesc As String = ""
         Dim FoundCount As Long = 0
         Dim firstCode As String = ""
 
         Dim lenTy As Integer = Len(TyedSoFar)
-        Dim TtTU As String = UCase(TyedSoFar)
+        Dim TyedSoFarUc As String = UCase(TyedSoFar)
 
         For Each kvp As KeyValuePair(Of String, SageLine50jobSearchRec) In JobList
             Dim acCode2 As String = ""
@@ -510,24 +500,24 @@ Again:
             If lookupByNameToo Then
                 ' With name search on, a job also matches when its name contains the text
                 ' anywhere, compared without case.
-                If Left(kvp.Key, lenTy) = TtTU Or InStr(acDesc, TtTU, CompareMethod.Text) > 0 Then
+                If Left(kvp.Key, lenTy) = TyedSoFarUc Or InStr(acDesc, TyedSoFarUc, CompareMethod.Text) > 0 Then
                     match = True
                 End If
             Else
                 ' The typed text was uppercased above, so this matches only references whose
                 ' leading characters equal that uppercase text.
-                If Left(kvp.Key, lenTy) = TtTU Then
+                If Left(kvp.Key, lenTy) = TyedSoFarUc Then
                     match = True
                 End If
             End If
 
             If match Then
                 If FoundCount = 0 Then firstCode = kvp.Key
-                iii = New ListViewItem
-                iii.Text = kvp.Key
-                iii.SubItems.Add(acDesc)
-                If FoundCount = 0 Then iii.Selected = True
-                iList.ListViewBox.Items.Add(iii)
+                itm = New ListViewItem
+                itm.Text = kvp.Key
+                itm.SubItems.Add(acDesc)
+                If FoundCount = 0 Then itm.Selected = True
+                iList.ListViewBox.Items.Add(itm)
                 FoundCount = FoundCount + 1
             End If
 

@@ -18,11 +18,11 @@ Public Class SageLine50vatCode
         co.appendTitles("code,Description,ecSalesField,ecPurchasesField,taxRate")
         For Each it In vatList
             With it.Value
-                co.appendLineData(CStr(.Code))
-                co.appendLineData(CStr(.Description))
-                co.appendLineData(CBool(.ecSalesField))
-                co.appendLineData(CBool(.ecPurchasesField))
-                co.appendLineData(CDbl(.taxRate), 2)
+                co.appendLineData(.Code)
+                co.appendLineData(.Description)
+                co.appendLineData(.ecSalesField)
+                co.appendLineData(.ecPurchasesField)
+                co.appendLineData(.taxRate, 2)
                 co.finishedLine()
             End With
             ret = ret + 1
@@ -76,12 +76,12 @@ Public Class SageLine50vatCode
             '"T99_Inuse"
             Dim nID = CStr(t)
             ' Each code's fields are named T<n>_..., for n from 0 to 99.
-            Dim ctrl As Long = ow.Fields.Item("T" + CStr(t) + "_Inuse").Value
+            Dim inUse As Long = ow.Fields.Item("T" + CStr(t) + "_Inuse").Value
             Dim NAME As String = ow.Fields.Item("T" + CStr(t) + "_Description").Value
 
             ' Code 9 is always loaded, even when not in use or without a description; every other
             ' code needs a nonzero in-use flag and a non-empty description.
-            If (ctrl And (NAME <> "")) Or (nID = "9") Then
+            If (inUse And (NAME <> "")) Or (nID = "9") Then
                 With nrec
                     .Code = nID
                     .Description = NAME
@@ -171,11 +171,11 @@ Public Class SageLine50vatCode
 
     Public Function SearchForTyedSoFar(LookupInFilterRow As Boolean, TyedSoFar As String, WindowTitle As String, Optional ByVal andReturnCommaName As Boolean = False, Optional ByVal filterECVAT As Boolean = False, Optional ByVal returnForPurchase As Boolean = False) As String
         SearchForTyedSoFar = ""
-        Dim ListOpazbySearchString As Boolean = False
-        Dim onlyOnepossible As Boolean = False
-        settings.ShouldDoAFullNameSearch(TyedSoFar, ListOpazbySearchString, onlyOnepossible)
+        Dim IncludeAll As Boolean = False
+        Dim DoNameSearch As Boolean = False
+        settings.ShouldDoAFullNameSearch(TyedSoFar, IncludeAll, DoNameSearch)
 
-        If (TyedSoFar = "") And (ListOpazbySearchString = False) Then Exit Function ' nothing typed so nothing to look for
+        If (TyedSoFar = "") And (IncludeAll = False) Then Exit Function ' nothing typed so nothing to look for
 
         Dim frm As frmDisplayList2Col
         Do
@@ -201,7 +201,7 @@ Public Class SageLine50vatCode
                 desc = kvp.Value.Description
 
                 ' In this mode every code is listed, whatever was typed.
-                If ListOpazbySearchString Then
+                If IncludeAll Then
                     shoudlList = True
                 Else
                     stageNam = kvp.Key

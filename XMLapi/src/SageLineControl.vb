@@ -44,15 +44,15 @@ Public Class SageLine50sundry
       Dim fd As Object = ows.CreateCharityFund
       Dim ShortName As String = ""
       Dim i As Long = 1
-      Dim cda As String = ""
+      Dim fundID As String = ""
 
       ' Fund slots 1 to 999 are probed. A slot whose Load fails is skipped, and entries are keyed
       ' by FUNDID, not by the slot number.
       For i = 1 To 999
         If fd.Load(i) Then
-          cda = fd.FUNDID
+          fundID = fd.FUNDID
           ShortName = fd.DESCRIPTION
-          If ShortName <> "" Then recList.Add(cda, ShortName)
+          If ShortName <> "" Then recList.Add(fundID, ShortName)
         End If
       Next
       fd = Nothing
@@ -234,14 +234,14 @@ Public Class SageLine50department
 
     Dim dd As Object = ows.CreateObject("DepartmentData")
     Dim ShortName As String = ""
-    Dim CurrencyID As Long = 0
+    Dim DepartmentNumber As Long = 0
     Dim c As Integer = dd.Count
     For r As Integer = 1 To c
       dd.Read(r)
       ShortName = dd.Fields.Item("NAME").Value
       ' Keyed by the department NUMBER field, not by the row.
-      CurrencyID = dd.Fields.Item("NUMBER").Value
-      If ShortName <> "" Then recList.Add(CurrencyID, ShortName)
+      DepartmentNumber = dd.Fields.Item("NUMBER").Value
+      If ShortName <> "" Then recList.Add(DepartmentNumber, ShortName)
     Next r
     dd = Nothing
     listRead = True
@@ -304,8 +304,8 @@ Public Class SageLine50_CommonSearch
                                      Optional ByVal andReturnCommaName As Boolean = False) As String
     SearchForTyedSoFar = ""
     Dim EveryThing As Boolean = False
-    Dim JustNumeric As Boolean = False
-    Globals.settings.ShouldDoAFullNameSearch(TyedSoFar, EveryThing, JustNumeric)
+    Dim DoNameSearch As Boolean = False
+    Globals.settings.ShouldDoAFullNameSearch(TyedSoFar, EveryThing, DoNameSearch)
     ' Empty typed text returns "" without loading anything, unless the settings ask for every
     ' entry.
     If TyedSoFar = "" And Not EveryThing Then
@@ -426,14 +426,12 @@ Public Class zsage50exceptionHandler
 
   Public Sub AddAllImport(ByVal exceptionID As String)
     If Not allowableAllImport.ContainsKey(exceptionID) Then
-      Dim e = New SageLine200excpt
-      allowableAllImport.Add(exceptionID, e)
+      allowableAllImport.Add(exceptionID, New SageLine200excpt)
     End If
   End Sub
   Public Sub AddThisImport(ByVal exceptionID As String)
     If Not allowableThisImport.ContainsKey(exceptionID) Then
-      Dim e = New SageLine200excpt
-      allowableThisImport.Add(exceptionID, e)
+      allowableThisImport.Add(exceptionID, New SageLine200excpt)
     End If
   End Sub
   ''' <summary>
